@@ -86,7 +86,7 @@ Public Class ReadWriteSettingFiles
             Dim iSetting As Integer
 
             '固定登録のファイル名発見ループ
-            For iFixed = 1 To _RejectFiles.Length - 1
+            For iFixed = 0 To _RejectFiles.Length - 1
                 '設定中の固定登録の設定発見ループ
                 For iSetting = 0 To SettingM.RejectExtName.Count - 1
                     '固定登録と設定に登録されている拡張子を比較
