@@ -526,12 +526,12 @@ Partial Public Class frmAirBackRestore
                     ' used.
                     _RestoreOrDelete = New RestoreOrDelete
                     If _isStandAlone Then
-                        Call _RestoreOrDelete.DoAction(RestoreOrDelete.enmActModeUI.ACT_RESTORE, Lists.list, Me, _
+                        Call _RestoreOrDelete.DoAction(RestoreOrDelete.enmActModeUI.Restore, Lists.list, Me, _
                                                        _SettingMain.tSeparateFile.Item(0), _
                                                        wPWord, Me.rdbRestoreSelect1.Checked, False, _
                                                        wIsEdge, wFileSize, wFileCount, False, False, False, False)
                     Else
-                        Call _RestoreOrDelete.DoAction(RestoreOrDelete.enmActModeUI.ACT_RESTORE, Lists.list, Me, _
+                        Call _RestoreOrDelete.DoAction(RestoreOrDelete.enmActModeUI.Restore, Lists.list, Me, _
                                                        _SettingMainPC.tSeparateFile.Item(0), _
                                                        wPWord, Me.rdbRestoreSelect1.Checked, False, _
                                                        wIsEdge, wFileSize, wFileCount, False, False, False, False)
@@ -600,7 +600,7 @@ Partial Public Class frmAirBackRestore
                     _RestoreOrDelete = New RestoreOrDelete
                     ' Delete always uses the media settings and no passphrase, whether or not the
                     ' program is stand-alone.
-                    Call _RestoreOrDelete.DoAction(RestoreOrDelete.enmActModeUI.ACT_DELETE, Lists.list, Me, _
+                    Call _RestoreOrDelete.DoAction(RestoreOrDelete.enmActModeUI.Delete, Lists.list, Me, _
                                                    _SettingMain.tSeparateFile.Item(0), "", Me.rdbRestoreSelect1.Checked, False, _
                                                    False, wFileSize, wFileCount, wDeleteReadOnly, False, False, False)
                     If Not _RestoreOrDelete Is Nothing Then

@@ -125,13 +125,13 @@ Partial Public Class frmAirBackRestore
                 Case SortOrder.Descending
                     _ListViewSortOrder = SortOrder.Ascending
             End Select
-            ' Column 0 sorts as text, column 1 as a date, and any other column uses 指定なし.
-            Dim ColumnType As ListViewItemComparer.enmSortItem = ListViewItemComparer.enmSortItem.指定なし
+            ' Column 0 sorts as text, column 1 as a date, and any other column uses Other.
+            Dim ColumnType As ListViewItemComparer.enmSortItem = ListViewItemComparer.enmSortItem.Other
             Select Case e.Column
                 Case 0
-                    ColumnType = ListViewItemComparer.enmSortItem.文字列
+                    ColumnType = ListViewItemComparer.enmSortItem.Name
                 Case 1
-                    ColumnType = ListViewItemComparer.enmSortItem.日付
+                    ColumnType = ListViewItemComparer.enmSortItem.DateTime
             End Select
             ListViewRestore1.ListViewItemSorter = New ListViewItemComparer(e.Column, _ListViewSortOrder, ColumnType)
             ' Assigning the comparer sorts the items once; clearing it afterwards keeps that order

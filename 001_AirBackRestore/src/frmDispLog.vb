@@ -87,12 +87,12 @@ Public Class frmDispLog
             Dim SortItem As CommonVB.ListViewItemComparer.enmSortItem
             Select Case e.Column
                 Case 0
-                    SortItem = CommonVB.ListViewItemComparer.enmSortItem.Information
+                    SortItem = CommonVB.ListViewItemComparer.enmSortItem.Other
                 Case 1
                     SortItem = CommonVB.ListViewItemComparer.enmSortItem.DateTime
-                ' Columns after the second use the Information kind with their own column index.
+                ' Columns after the second use the Other kind with their own column index.
                 Case Else
-                    SortItem = CommonVB.ListViewItemComparer.enmSortItem.Information
+                    SortItem = CommonVB.ListViewItemComparer.enmSortItem.Other
             End Select
             ' Assigning a sorter makes the ListView sort once. Clearing it straight after keeps
             ' that order without re-sorting rows added later.

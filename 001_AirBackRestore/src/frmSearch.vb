@@ -391,7 +391,7 @@ Public Class frmSearch
                 'クラス準備
                 _RestoreOrDelete = New RestoreOrDelete
                 'リストア実行               '戻り値は今は無視する
-                _RestoreOrDelete.DoAction(RestoreOrDelete.enmActModeUI.RestoreAction, _
+                _RestoreOrDelete.DoAction(RestoreOrDelete.enmActModeUI.Restore, _
                                                   lstForRestore.list, _
                                                   Me, _
                                                   _tSeparatePC, _
@@ -460,7 +460,7 @@ Public Class frmSearch
                 _RestoreOrDelete = New RestoreOrDelete
                 '削除対象あり
                 Dim bExistsDelete As Boolean
-                bExistsDelete = _RestoreOrDelete.DoAction(RestoreOrDelete.enmActModeUI.DeleteAction, _
+                bExistsDelete = _RestoreOrDelete.DoAction(RestoreOrDelete.enmActModeUI.Delete, _
                                                           lstForDelete.list, _
                                                           Me, _
                                                           _tSeparateMedia, _
@@ -1038,10 +1038,10 @@ NextFolder:
             '--------------------------------------------------------------------------
             'ソート順の問題で、0の場合、Ascending、
             '--------------------------------------------------------------------------
-            Dim SortMode As CommonVB.ListViewItemComparer.enmSortItem = CommonVB.ListViewItemComparer.enmSortItem.Unknown
+            Dim SortMode As CommonVB.ListViewItemComparer.enmSortItem = CommonVB.ListViewItemComparer.enmSortItem.Other
             Select Case e.Column
-                Case 0 : SortMode = CommonVB.ListViewItemComparer.enmSortItem.StringCompare
-                Case 2 : SortMode = CommonVB.ListViewItemComparer.enmSortItem.DateFormat
+                Case 0 : SortMode = CommonVB.ListViewItemComparer.enmSortItem.Name
+                Case 2 : SortMode = CommonVB.ListViewItemComparer.enmSortItem.DateTime
             End Select
             Me.ListViewResult.ListViewItemSorter = New CommonVB.ListViewItemComparer(e.Column, _ListViewSortOrder, SortMode)
             ' Assigning the comparer sorts the items once. Clearing it stops later Items.Add calls
