@@ -1682,7 +1682,8 @@ Public Class RestoreOrDelete
                         OtherSrc & vbTab & OtherDst & vbTab & _
                         CInt(MessageLevel).ToString & vbTab & ErrCode.ToString
 
-            sw.WriteLine(writeline)
+            ' CRLF on every platform: frmDispLog reads the lines back by CRLF.
+            sw.Write(writeline & vbCrLf)
 
             ' リソース開放
             sw.Close()

@@ -77,7 +77,7 @@ Partial Public Class frmAirBackRestore
                 If _isStandAlone Then
                     .SetBackupPath = cmbSelBackupSet.SelectedItem.ToString
                 Else
-                    .SetBackupPath = cmbSelBackupSet.SelectedItem.ToString & "\RI\" & System.Environment.UserName
+                    .SetBackupPath = Path.Combine(cmbSelBackupSet.SelectedItem.ToString, "RI", System.Environment.UserName)
                 End If
                 ' Only the first entry of each settings list is used. An empty list throws and is
                 ' reported by the catch.
@@ -121,6 +121,11 @@ Partial Public Class frmAirBackRestore
             ' an empty lblHit means there is no place to go up from. A name that matches no case
             ' leaves wType at 0.
             Select Case Me.TreeViewRestore.SelectedNode.Name
+                Case enmBackupKind.Document.ToString : wType = enmRX77SourceType.MyDocument
+                Case enmBackupKind.Picture.ToString : wType = enmRX77SourceType.MyPicture
+                Case enmBackupKind.Music.ToString : wType = enmRX77SourceType.MyMusic
+                Case enmBackupKind.Video.ToString : wType = enmRX77SourceType.Video
+                Case enmBackupKind.Folder.ToString : wType = enmRX77SourceType.Folder
                 Case enmBackupKind.CLOUD.ToString
                     wType = enmRX77SourceType.CLOUD
                 Case enmBackupKind.CIFS.ToString
@@ -173,6 +178,9 @@ Partial Public Class frmAirBackRestore
                 Case Else
                     wTargetPath = wNodePath
             End Select
+            ' Written the way the file system gives paths back, as wKeepPath is, so IndexOf below
+            ' compares like with like.
+            wTargetPath = Path.GetFullPath(wTargetPath)
 
             ' Both lists are hidden first, and each branch below shows again only the list it
             ' fills.
@@ -205,7 +213,7 @@ Partial Public Class frmAirBackRestore
                     ' The generation must be set from the media settings' BackupToFolder before
                     ' DispNodes, because DispNodes reads GetGenerationString.
                     SetBackupGeneration(-1, Me.GetTargetBase(wType, Me._SettingMain.tSeparateFile.Item(0).BackupToFolder, _isStandAlone), "")
-                    DispNodes(Me.GetGenerationString, Me.TreeViewRestore.Nodes("folder"), Me.ListViewRestore2, "")
+                    DispNodes(Me.GetGenerationString, Me.TreeViewRestore.Nodes(enmBackupKind.S3.ToString), Me.ListViewRestore2, "")
                     Me.ListViewRestore2.Enabled = True
                     Me.ListViewRestore2.Visible = True
                 Else

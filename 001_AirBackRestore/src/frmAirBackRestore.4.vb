@@ -40,9 +40,9 @@ Partial Public Class frmAirBackRestore
                         Case enmBackupKind.Favoriates.ToString : SelectedKind = enmBackupKind.Favoriates
                     End Select
 
-                ' Mail and browser nodes list their backed-up sources in ListViewRestore2, not a
-                ' folder's contents.
-                Case "メール", "インターネット"
+                ' Mail and browser nodes list their backed-up sources, and the secret folder its
+                ' folders, in ListViewRestore2, not a folder's contents.
+                Case "メール", "インターネット", "SF"
                     ListViewRestore2.Visible = True
                     ListViewRestore2.Enabled = True
                     DispNodes(GetGenerationString, eNode, ListViewRestore2, backupBase)
@@ -153,6 +153,15 @@ Partial Public Class frmAirBackRestore
                         End If
                     Next
 
+                Case "SF"
+                    ' The secret folder lists the folders of its generation folder.
+                    searchFolder = GetTargetBase(enmRX77SourceType.SF, cmbSelBackupSet.Items(cmbSelBackupSet.SelectedIndex).ToString, _isStandAlone) & NowGeneration
+                    If Directory.Exists(searchFolder) Then
+                        For Each folder1 As DirectoryInfo In New DirectoryInfo(AddFolderSlash(searchFolder)).GetDirectories
+                            folderList.Add(folder1.Name)
+                        Next
+                    End If
+
             End Select
             BaseFolderName = ""
             ListviewTmp.Items.Clear()
@@ -190,6 +199,8 @@ Partial Public Class frmAirBackRestore
                             Case enmRX77SourceType.Network
                                 ListviewTmp.Items(ListviewTmp.Items.Count - 1).Tag = Path.Combine(tmpfolderName, tmpFilename1.Replace("\\", ""))
                         End Select
+                    Case "SF"
+                        ListviewTmp.Items(ListviewTmp.Items.Count - 1).Tag = Path.Combine(tmpfolderName, tmpFilename1)
                     Case Else
                         ' For mail and browser rows, the tag is the configured source name itself,
                         ' not a path.

@@ -120,7 +120,7 @@ Partial Public Class frmAirBackRestore
 
                     If IsTemporaryFolder = True Then
                         wD1 = FolderTo
-                        wD2 = Path.GetDirectoryName(wpFrom)
+                        wD2 = FolderFrom
                     Else
                         Select Case eRX77SourceType
                             Case enmRX77SourceType.ネットワーク
@@ -138,7 +138,7 @@ Partial Public Class frmAirBackRestore
                                 Dim wStr = wpFrom.Replace(targetFixed, "")
                                 ' The leading backslash must go, because Path.Combine treats a
                                 ' rooted second argument as absolute and would discard myBaseDir.
-                                If wStr.StartsWith("\") = True Then wStr = wStr.Remove(0, 1)
+                                If wStr.StartsWith("\") OrElse wStr.StartsWith(Path.DirectorySeparatorChar) Then wStr = wStr.Remove(0, 1)
                                 wD1 = Path.Combine(myBaseDir, wStr)
                                 wD2 = wpFrom
                         End Select

@@ -451,6 +451,7 @@ Public Class frmSearch
                 Dim cntFiles As Long = 0
                 Dim cntFolders As Long = 0
                 lstForDelete.list = MakeListOfRestore(lstListViewCopySources, cntFiles, cntFolders)
+                lstForDelete.list.Reverse() 'フォルダはその中身を消した後に消す（MakeListOfRestoreはフォルダを中身より前に並べる）
                 If lstForDelete Is Nothing OrElse lstForDelete.list.Count = 0 Then
                     MessageBox.Show(Me, "削除できるものがありません。", "AirBack 注意", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Me.Enabled = True
@@ -515,8 +516,8 @@ Public Class frmSearch
             '---------------------------------------------------------
             Dim RestoreFolder As String = ""
 
-            ' When the temp-folder option is off, RestoreFolder stays empty and Path.Combine
-            ' returns just the item name as the destination.
+            ' When the temp-folder option is off, RestoreFolder is each item's original folder,
+            ' taken in the loop below.
             If Me.rdbRestoreSelect2.Checked Then
                 RestoreFolder = Me.txtRestoreFolderPath.Text
             End If
@@ -537,6 +538,7 @@ Public Class frmSearch
                 Dim Name As String = lvItem.SubItems(0).Text
                 Dim FullName As String = items(1)
                 Dim Folder As String = IO.Path.GetDirectoryName(FullName)
+                If Me.rdbRestoreSelect1.Checked Then RestoreFolder = GetOriginalFolder(eRX77SourceType, Folder)
                 Dim Sz As String = lvItem.SubItems(2).Text
                 '----------------------------------------------------------
                 'フォルダ
@@ -578,6 +580,26 @@ Public Class frmSearch
     End Function
 
     ''' <summary>
+    ''' 元の場所に戻す場合のリストア先フォルダ（メイン画面と同じ元の場所）。それ以外の種類は""
+    ''' </summary>
+    ''' <param name="eRX77SourceType">種類</param>
+    ''' <param name="Folder">バックアップ内のフォルダ（検索パス\種類\世代\...）</param>
+    Private Function GetOriginalFolder(ByVal eRX77SourceType As CommonVB.CommonFunc.enmRX77SourceType, ByVal Folder As String) As String
+        '検索パス\種類\世代\ より下（"...\MD\00\写真" → "写真"、任意のフォルダは "D\work"）
+        Dim rest As String = Folder.Substring(Math.Min(Folder.Length, Me.txtSearchPath.Text.Length + 7))
+        Select Case eRX77SourceType
+            Case CommonVB.CommonFunc.enmRX77SourceType.rstDT : Return IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), rest)
+            Case CommonVB.CommonFunc.enmRX77SourceType.rstMD : Return IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), rest)
+            Case CommonVB.CommonFunc.enmRX77SourceType.rstMM : Return IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyMusic), rest)
+            Case CommonVB.CommonFunc.enmRX77SourceType.rstMP : Return IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyPictures), rest)
+            Case CommonVB.CommonFunc.enmRX77SourceType.rstMV : Return IO.Path.Combine(IO.Path.GetDirectoryName(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)), "videos", rest)
+            Case CommonVB.CommonFunc.enmRX77SourceType.rstLD : If rest <> "" Then Return rest.Insert(1, ":") 'D\work → D:\work
+            Case CommonVB.CommonFunc.enmRX77SourceType.rstNP : Return "\\" & rest 'srv\share → \\srv\share
+        End Select
+        Return ""
+    End Function
+
+    ''' <summary>
     ''' 指定されたフォルダに入っているファイル、フォルダをリストに追加する（再帰）
     ''' </summary>
     ''' <param name="eRX77SourceType"></param>
@@ -603,18 +625,18 @@ Public Class frmSearch
                     ' The destination keeps the path relative to BackupFolder, the selected
                     ' folder's parent. For example, BackupFolder "D:\B\AB\03" and file
                     ' "D:\B\AB\03\docs\x.txt" give "<restore>\docs\x.txt".
-                    lstTmp.Add(eRX77SourceType.ToString & "|" & 1 & "|" & fs.FullName & "|" & IO.Path.Combine(ToRestore, fs.FullName.Replace(BackupFolder & "\", "")) & "|0|1") '1:ファイル、1項目追加（SFからTMPへのコピーは必ず行われる）
+                    lstTmp.Add(eRX77SourceType.ToString & "|" & 1 & "|" & fs.FullName & "|" & IO.Path.Combine(ToRestore, fs.FullName.Replace(BackupFolder & IO.Path.DirectorySeparatorChar, "")) & "|0|1") '1:ファイル、1項目追加（SFからTMPへのコピーは必ず行われる）
                 Else
-                    lstTmp.Add(eRX77SourceType.ToString & "|" & 1 & "|" & fs.FullName & "|" & IO.Path.Combine(ToRestore, fs.FullName.Replace(BackupFolder & "\", "")) & "|0|0") '1:ファイル、0項目追加しない
+                    lstTmp.Add(eRX77SourceType.ToString & "|" & 1 & "|" & fs.FullName & "|" & IO.Path.Combine(ToRestore, fs.FullName.Replace(BackupFolder & IO.Path.DirectorySeparatorChar, "")) & "|0|0") '1:ファイル、0項目追加しない
                 End If
                 cntF += 1
             Next
             '取得した、フォルダアイテムに対する処理
             For Each dr As System.IO.DirectoryInfo In fld.GetDirectories()
                 If dr.FullName.StartsWith(backuppath) Then
-                    lstTmp.Add(eRX77SourceType.ToString & "|" & 0 & "|" & dr.FullName & "|" & IO.Path.Combine(ToRestore, dr.FullName.Replace(BackupFolder & "\", "")) & "|0|1") '0:フォルダ、1項目追加（SFからTMPへのコピーは必ず行われる）
+                    lstTmp.Add(eRX77SourceType.ToString & "|" & 0 & "|" & dr.FullName & "|" & IO.Path.Combine(ToRestore, dr.FullName.Replace(BackupFolder & IO.Path.DirectorySeparatorChar, "")) & "|0|1") '0:フォルダ、1項目追加（SFからTMPへのコピーは必ず行われる）
                 Else
-                    lstTmp.Add(eRX77SourceType.ToString & "|" & 0 & "|" & dr.FullName & "|" & IO.Path.Combine(ToRestore, dr.FullName.Replace(BackupFolder & "\", "")) & "|0|0") '0:フォルダ、0項目追加しない
+                    lstTmp.Add(eRX77SourceType.ToString & "|" & 0 & "|" & dr.FullName & "|" & IO.Path.Combine(ToRestore, dr.FullName.Replace(BackupFolder & IO.Path.DirectorySeparatorChar, "")) & "|0|0") '0:フォルダ、0項目追加しない
                 End If
                 cntD += 1
                 '再帰
@@ -692,7 +714,7 @@ Public Class frmSearch
                 bIsTopAndSecret = True
             Else
                 ' The SF folder's own files are not listed, but its subfolders are still searched.
-                If LastFolder = "\SF" Then
+                If LastFolder = IO.Path.DirectorySeparatorChar & "SF" Then
                     GoTo SearchSubFolders
                 End If
                 Dim s() As String = System.IO.Directory.GetFiles(SearchPath & "\")
@@ -772,7 +794,7 @@ SearchSubFolders:
 
                 ' This is the folder path relative to the root, uppercased. For example,
                 ' "D:\B\ab\03\docs" becomes "AB\03\DOCS".
-                TargetPath = subFolder.FullName.Replace(CommonVB.CommonFunc.AddFolderSlash(setBackupPath), "").ToUpper
+                TargetPath = subFolder.FullName.Replace(IO.Path.DirectorySeparatorChar, "\"c).Replace(CommonVB.CommonFunc.AddFolderSlash(setBackupPath.Replace(IO.Path.DirectorySeparatorChar, "\"c)), "").ToUpper
                 '
                 For ii As Integer = 0 To modCommon.FIX_DIR.Length - 1
                     ' FIX_DIR entries 0 to 6 and 17 are structural folders. A folder equal to one
@@ -884,6 +906,8 @@ NextFolder:
             ' The first two characters after the search path are the type folder. They decide
             ' which label replaces the internal prefix in the location column.
             If newRootFolder <> "" Then newRootFolder = newRootFolder.Substring(1, 2)
+            ' 下の比較は区切りを "\" で組むので、検索パスより下の区切り (Mono の FullName では "/") を "\" にそろえる
+            pathFolder = Me.txtSearchPath.Text & pathFolder.Substring(Me.txtSearchPath.Text.Length).Replace(IO.Path.DirectorySeparatorChar, "\"c)
             Select Case newRootFolder
                 Case modCommon.FIX_DIR(0), modCommon.FIX_DIR(1)
                     '--------------------------------------

@@ -100,7 +100,7 @@ Module modCommon
       ' Path.Combine returns the second part alone when it starts with "\", so the separator has
       ' to be removed. With StartPathDE "E:\bk\LD", StartPath "E:\bk\LD\a" and ToRestore "C:\r",
       ' this gives "\a", then "a", then "C:\r\a".
-      If strTmp.StartsWith("\") Then
+      If strTmp.StartsWith("\") OrElse strTmp.StartsWith(System.IO.Path.DirectorySeparatorChar) Then
         strTmp = strTmp.Substring(1, strTmp.Length - 1)
       End If
       strTmp = System.IO.Path.Combine(ToRestore, strTmp)
@@ -126,7 +126,7 @@ Module modCommon
                           TargetBaseGen,
                           IsTemporaryFolder,
                           StartPathDE,
-                          dir.FullName,
+                          CommonFunc.AddFolderSlash(StartPath) & dir.Name,
                           ToRestore,
                           lstRestore,
                           pd,
