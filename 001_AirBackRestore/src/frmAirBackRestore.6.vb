@@ -135,7 +135,7 @@ Partial Public Class frmAirBackRestore
                             Case Else
                                 ' Stripping targetFixed maps a backup path back to its original
                                 ' place, e.g. targetFixed\Sub\a becomes myBaseDir\Sub\a.
-                                Dim wStr = wpFrom.Replace(targetFixed, "")
+                                Dim wStr = Path.GetFullPath(wpFrom).Replace(Path.GetFullPath(targetFixed), "")
                                 ' The leading backslash must go, because Path.Combine treats a
                                 ' rooted second argument as absolute and would discard myBaseDir.
                                 If wStr.StartsWith("\") OrElse wStr.StartsWith(Path.DirectorySeparatorChar) Then wStr = wStr.Remove(0, 1)
@@ -170,8 +170,8 @@ Partial Public Class frmAirBackRestore
                                     wpTo = wpTo.Insert(1, ":")
                                 End If
                             Case Else
-                                Dim wStr = FolderFrom.Replace(targetFixed, "")
-                                If wStr.StartsWith("\") = True Then wStr = wStr.Remove(0, 1)
+                                Dim wStr = Path.GetFullPath(FolderFrom).Replace(Path.GetFullPath(targetFixed), "")
+                                If wStr.StartsWith("\") OrElse wStr.StartsWith(Path.DirectorySeparatorChar) Then wStr = wStr.Remove(0, 1)
                                 wpTo = Path.Combine(myBaseDir, wStr)
                         End Select
                     End If

@@ -59,8 +59,8 @@ Public Class BrowseTests
     ''' <summary>UI スレッドでメイン画面を開いて body を実行し、終わったら (確認に OK で答えて) 閉じる</summary>
     Private Sub Run(body As Action(Of frmAirBackRestore))
         Dim err As ExceptionDispatchInfo = Nothing
-        ' Mono は BackgroundWorker の完了などの Post を、はじめてコントロールを作ったスレッドへ送る。
-        ' それをこのスレッドにして、待つ間もメッセージを回す
+        ' Mono はスレッドをまたぐ Post (BackgroundWorker の完了など) と Application.Exit の WM_QUIT を、はじめて
+        ' コントロールを作ったスレッドへ送る。それをこのスレッドにし、待つ間も終わった後もメッセージを回す
         Call New Control().Dispose()
         Dim t As New Thread(Sub()
                                 Dim timer As New Windows.Forms.Timer With {.Interval = 100}
@@ -81,9 +81,10 @@ Public Class BrowseTests
                             End Sub)
         t.SetApartmentState(ApartmentState.STA)
         t.Start()
-        Do Until t.Join(50)
+        Do
             Application.DoEvents()
-        Loop
+        Loop Until t.Join(50)
+        Application.DoEvents()
         err?.Throw()
     End Sub
 

@@ -22,7 +22,7 @@ Public Class RestoreTests
         Dim ss As New ReadWriteConfigXML.clsSeparateSettings
         ' 0～4 はデスクトップ～ビデオ (Desktop = 7 ～ Video = 11)、5 から Thunderbird と任意のフォルダ
         ss.tSetting.AddRange(Enumerable.Range(7, 5).Select(Function(k) New ReadWriteConfigXML.clsSetting With {.BackupKind = CType(k, CommonVB.CommonFunc.enmBackupKind)}))
-        ss.tSetting.Add(New ReadWriteConfigXML.clsSetting With {.BackupKind = CommonVB.CommonFunc.enmBackupKind.MailAddr, .BackupObject = "TB"})
+        ss.tSetting.Add(New ReadWriteConfigXML.clsSetting With {.BackupKind = CommonVB.CommonFunc.enmBackupKind.SendBox, .BackupObject = "TB"})
         ss.tSetting.Add(New ReadWriteConfigXML.clsSetting With {.BackupKind = CommonVB.CommonFunc.enmBackupKind.選択フォルダ, .BackupObject = orig})
         Assert.True(New ReadWriteConfigXML(setPath, setPath, ReadWriteConfigXML.enmMode.保存, Nothing).Write(setPath, sm, {ss}, "", False, 0))
         ' frmStartup (PC モード) と同じ
@@ -265,11 +265,20 @@ Public Class RestoreTests
         Backup(Path.Combine(bset, "MD", "00", "0003"), "report.txt", "r")
         Open("ドキュメント", "写真", "0003")
         Dim docs As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
-
-        Dim rows() As String = Make("MakeListOfRestore1", main.TreeViewRestore.SelectedNode.Name, False, main.lblFolderKeep.Text, "", "", main.ListViewRestore1, New List(Of String), 0L, 0L, CommonVB.CommonFunc.enmRX77SourceType.UNKNOUWN)
+        Dim rows = Function() Make("MakeListOfRestore1", main.TreeViewRestore.SelectedNode.Name, False, main.lblFolderKeep.Text, "", "", main.ListViewRestore1, New List(Of String), 0L, 0L, CommonVB.CommonFunc.enmRX77SourceType.UNKNOUWN)
 
         Assert.Equal({$"0|{bset}/MD/00/写真|{docs}/写真|0|0", $"0|{bset}/MD/00/写真/2019|{docs}/写真/2019|0|0",
-                      $"1|{bset}/MD/00/写真/2019/0002|{docs}/写真/2019/海.txt|1|0", $"1|{bset}/MD/00/0003|{docs}/report.txt|1|0"}, rows)
+                      $"1|{bset}/MD/00/写真/2019/0002|{docs}/写真/2019/海.txt|1|0", $"1|{bset}/MD/00/0003|{docs}/report.txt|1|0"}, rows())
+        ' 写真 をダブルクリックして開いた下の階層 (lblFolderKeep はファイルシステムの返すパス) からも元の場所へ
+        Backup(Path.Combine(bset, "MD", "00", "写真", "0001"), "旅行.txt", "trip")
+        Dim it As ListViewItem = main.ListViewRestore1.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "写真")
+        GetType(frmAirBackRestore).GetField("_ListViewHitPoint", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(main, New Drawing.Point(it.Bounds.X + 2, it.Bounds.Y + 2))
+        it.Selected = True
+        main.btnLowerFolder.PerformClick()
+        For Each i As ListViewItem In main.ListViewRestore1.Items
+            i.Checked = True
+        Next
+        Assert.Equal({$"0|{bset}/MD/00/写真/2019|{docs}/写真/2019|0|0", $"1|{bset}/MD/00/写真/2019/0002|{docs}/写真/2019/海.txt|1|0", $"1|{bset}/MD/00/写真/0001|{docs}/写真/旅行.txt|1|0"}, rows())
     End Sub
 
     <Fact>
