@@ -45,13 +45,7 @@ Public Class ReadWriteConfigXML
             SettingsSeparate = cfg.SeparateSettings
             Return True
         Catch ex As Exception
-            errMsg = fileName & vbCrLf & ex.Message
-            If IsWriteLog Then
-                _AccessLog.WriteLog(Global.AccessLog.AccessLog.enmLogKind.Err, Now, Global.AccessLog.AccessLog.enmMessageLevel.ERR,
-                                    System.Reflection.MethodBase.GetCurrentMethod.ReflectedType.Name, System.Reflection.MethodBase.GetCurrentMethod.Name,
-                                    0, 0, 0, fileName, ex.Message, "", "")
-            End If
-            Return False
+            Return Failed(fileName, ex, System.Reflection.MethodBase.GetCurrentMethod.Name, IsWriteLog, errMsg)
         End Try
     End Function
 
@@ -79,14 +73,21 @@ Public Class ReadWriteConfigXML
             End Using
             Return True
         Catch ex As Exception
-            errMsg = fileName & vbCrLf & ex.Message
-            If IsWriteLog Then
-                _AccessLog.WriteLog(Global.AccessLog.AccessLog.enmLogKind.Err, Now, Global.AccessLog.AccessLog.enmMessageLevel.ERR,
-                                    System.Reflection.MethodBase.GetCurrentMethod.ReflectedType.Name, System.Reflection.MethodBase.GetCurrentMethod.Name,
-                                    0, 0, 0, fileName, ex.Message, "", "")
-            End If
-            Return False
+            Return Failed(fileName, ex, System.Reflection.MethodBase.GetCurrentMethod.Name, IsWriteLog, errMsg)
         End Try
+    End Function
+
+    '-----------------------------------------------------------------------------
+    '　機能：Read/Write の失敗: errMsg にファイル名と理由を入れ、IsWriteLog ならログに書く
+    '　戻値：False
+    '-----------------------------------------------------------------------------
+    Private Function Failed(ByVal fileName As String, ByVal ex As Exception, ByVal MethodName As String, ByVal IsWriteLog As Boolean, ByRef errMsg As String) As Boolean
+        errMsg = fileName & vbCrLf & ex.Message
+        If IsWriteLog Then
+            _AccessLog.WriteLog(Global.AccessLog.AccessLog.enmLogKind.Err, Now, Global.AccessLog.AccessLog.enmMessageLevel.ERR,
+                                Me.GetType.Name, MethodName, 0, 0, 0, fileName, ex.Message, "", "")
+        End If
+        Return False
     End Function
 
     ''' <summary>AirBack.xml の中身 (ルート要素 AirBack)</summary>
