@@ -369,7 +369,8 @@ Partial Public Class frmAirBackRestore
                         ' appended to whatever is already there.
                         Return enmRetMakeList.OK
 
-                    Case CommonFunc.enmBackupKind.OtherDrive.ToString
+                    ' 任意のフォルダとシークレットフォルダーの行は、Tagがそのフォルダ
+                    Case CommonFunc.enmBackupKind.OtherDrive.ToString, "SF"
                         enmType = GetDriveKind(itm.Text)
                         SigTarget = itm.Tag.ToString
 
@@ -509,6 +510,13 @@ Partial Public Class frmAirBackRestore
                         ' This method does not build restore lists for the fixed-folder kinds;
                         ' reaching one returns NG at once.
                         Return enmRetMakeList.NG
+
+                    Case "SF"
+                        ' シークレットフォルダーの行は、Tagがそのフォルダ。SFのコピーは検索画面と同じく常に一時フォルダへ
+                        Dim SigTarget As String = Path.Combine(GetTargetBase(CommonFunc.enmRX77SourceType.StickyFold, cmbSelBackupSet.SelectedItem.ToString, _isStandAlone), Generation)
+                        If AddRestoreList(CommonFunc.enmRX77SourceType.StickyFold, SigTarget, True, SigTarget, itm.Tag.ToString, FolderTo, lstRestore, dlg, cntF, cntD, False, True) = enmRetMakeList.CANCEL Then
+                            Return enmRetMakeList.CANCEL
+                        End If
 
                     Case Else
 

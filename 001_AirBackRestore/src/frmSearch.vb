@@ -516,8 +516,8 @@ Public Class frmSearch
             '---------------------------------------------------------
             Dim RestoreFolder As String = ""
 
-            ' When the temp-folder option is off, RestoreFolder is each item's original folder,
-            ' taken in the loop below.
+            ' When the temp-folder option is off, RestoreFolder stays empty and Path.Combine
+            ' returns just the item name as the destination.
             If Me.rdbRestoreSelect2.Checked Then
                 RestoreFolder = Me.txtRestoreFolderPath.Text
             End If
@@ -538,7 +538,6 @@ Public Class frmSearch
                 Dim Name As String = lvItem.SubItems(0).Text
                 Dim FullName As String = items(1)
                 Dim Folder As String = IO.Path.GetDirectoryName(FullName)
-                If Me.rdbRestoreSelect1.Checked Then RestoreFolder = GetOriginalFolder(eRX77SourceType, Folder)
                 Dim Sz As String = lvItem.SubItems(2).Text
                 '----------------------------------------------------------
                 'フォルダ
@@ -577,26 +576,6 @@ Public Class frmSearch
             ' shows it.
             Throw New ApplicationException(ex.Message & vbCrLf & System.Reflection.MethodBase.GetCurrentMethod.Name)
         End Try
-    End Function
-
-    ''' <summary>
-    ''' 元の場所に戻す場合のリストア先フォルダ（メイン画面と同じ元の場所）。それ以外の種類は""
-    ''' </summary>
-    ''' <param name="eRX77SourceType">種類</param>
-    ''' <param name="Folder">バックアップ内のフォルダ（検索パス\種類\世代\...）</param>
-    Private Function GetOriginalFolder(ByVal eRX77SourceType As CommonVB.CommonFunc.enmRX77SourceType, ByVal Folder As String) As String
-        '検索パス\種類\世代\ より下（"...\MD\00\写真" → "写真"、任意のフォルダは "D\work"）
-        Dim rest As String = Folder.Substring(Math.Min(Folder.Length, Me.txtSearchPath.Text.Length + 7))
-        Select Case eRX77SourceType
-            Case CommonVB.CommonFunc.enmRX77SourceType.rstDT : Return IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), rest)
-            Case CommonVB.CommonFunc.enmRX77SourceType.rstMD : Return IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), rest)
-            Case CommonVB.CommonFunc.enmRX77SourceType.rstMM : Return IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyMusic), rest)
-            Case CommonVB.CommonFunc.enmRX77SourceType.rstMP : Return IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyPictures), rest)
-            Case CommonVB.CommonFunc.enmRX77SourceType.rstMV : Return IO.Path.Combine(IO.Path.GetDirectoryName(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)), "videos", rest)
-            Case CommonVB.CommonFunc.enmRX77SourceType.rstLD : If rest <> "" Then Return rest.Insert(1, ":") 'D\work → D:\work
-            Case CommonVB.CommonFunc.enmRX77SourceType.rstNP : Return "\\" & rest 'srv\share → \\srv\share
-        End Select
-        Return ""
     End Function
 
     ''' <summary>

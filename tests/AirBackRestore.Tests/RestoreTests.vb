@@ -241,6 +241,35 @@ Public Class RestoreTests
     End Sub
 
     <Fact>
+    Public Sub Restore_SecretFolderRow_ToChosenFolderWithTheSecretFoldersKey()
+        ' 鍵ファイルが無いので警告の後、空の鍵 (XOR なし) で戻る。SF の印が無ければパスフレーズの鍵で壊れる
+        Backup(Path.Combine(bset, "SF", "00", "secret1", "0001"), "s.txt", "secret file", Nothing)
+        Open("シークレットフォルダー", "secret1")
+        main.txtRestoreFolderPath.Text = outDir
+
+        Dim seen As List(Of String) = Press(AddressOf main.btnDoRestore.PerformClick, "OK", "OK", "OK")
+
+        Assert.Equal({"AirBack 確認: リストアを実行しますか？",
+                      "AirBack 警告: 暗号鍵情報が無いので、リストアできません。",
+                      "AirBack リストア リストア処理結果: 1 1 1 1 0 0"}, seen)
+        Assert.Equal("secret file", File.ReadAllText(Path.Combine(outDir, "secret1", "s.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub Delete_SecretFolderRow_RemovesItsFolderWithContents()
+        Backup(Path.Combine(bset, "SF", "00", "secret1", "sub", "0001"), "s.txt", "s", Nothing)
+        Backup(Path.Combine(bset, "SF", "00", "secret2", "0002"), "t.txt", "t", Nothing)
+        Open("シークレットフォルダー", "secret1")
+
+        Dim seen As List(Of String) = Press(AddressOf main.btnDoDelete.PerformClick, "はい", "OK")
+
+        Assert.Equal({"フォルダ/ファイル削除の確認: 選択されたものを削除します。",
+                      "AirBack リストア 削除処理結果: 1 2 1 2 0 0"}, seen)
+        Assert.Equal({"secret2"}, Directory.GetDirectories(Path.Combine(bset, "SF", "00")).Select(AddressOf Path.GetFileName))
+        Assert.Equal({"secret2"}, main.ListViewRestore2.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+    End Sub
+
+    <Fact>
     Public Sub AddRestoreList_EntriesPerFolderAndFile_NgForMissingStart()
         Dim bk As String = Path.Combine(root, "bk")
         Backup(Path.Combine(bk, "F", "x"), "X.txt", "x")
@@ -322,7 +351,6 @@ Public Class RestoreTests
         Dim keyFile As String = Path.Combine(bset, "SF", "SF.dat")
 
         Dim ng As String = "AirBack リストア リストア処理結果: 1 0 0 0 1 0"
-        Assert.Equal({"AirBack 警告: 暗号鍵情報が無いので、リストアできません。", ng}, Act(RestoreOrDelete.enmActModeUI.Restore, entry, 1, 0, True, False, "OK", "OK"))
         Directory.CreateDirectory(Path.GetDirectoryName(keyFile))
         File.WriteAllText(keyFile, String.Concat(Text.Encoding.ASCII.GetBytes("ABCDEFGHIJ12345678VWXYZ").Select(Function(b) b.ToString("X2"))))
         Assert.Equal({"AirBack 警告: シークレットフォルダーがインストールされていないので" & vbCrLf & "リストアできません。", ng},

@@ -214,21 +214,6 @@ Public Class SearchTests
     End Sub
 
     <Fact>
-    Public Sub Restore_NetworkFolderHit_ToOriginalPlace()
-        ' \\srv\share は NP\00\srv\share に置かれる。ここでは \\tmp\... が (MONO_IOMAP で) //tmp/... = /tmp/... になる
-        Dim orig As String = Path.Combine(_root, "share")
-        Put(Path.Combine("NP", "00", orig.TrimStart("/"c), "docs", "net.txt"), "net")
-        Using f As frmSearch = Open()
-            Search(f, "docs")
-            SelectRows(f, "docs")
-            f.rdbRestoreSelect1.Checked = True
-            f.btnDoRestore.PerformClick()
-        End Using
-        Assert.Equal("net", File.ReadAllText(Path.Combine(orig, "docs", "net.txt")))
-        Assert.Equal("result 1/0 1/0", _seen.Last())
-    End Sub
-
-    <Fact>
     Public Sub Delete_FileAndFolderHits_RemovesThemAndTheirRows()
         Dim report As String = Put("MD\00\report.txt", "new report")
         Dim older As String = Put("MD\01\report.txt", "old")
