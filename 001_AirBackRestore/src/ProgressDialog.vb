@@ -227,7 +227,14 @@ Public Class ProgressDialog
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        form.Invoke(New MethodInvoker(AddressOf form.Dispose))
+        ' Without Show there is no form. After Close, Run disposes the form once ShowDialog
+        ' returns, so this only waits for that.
+        If form Is Nothing Then Return
+        If closing Then
+            thread.Join()
+        Else
+            form.Invoke(New MethodInvoker(AddressOf form.Dispose))
+        End If
     End Sub
 
     Private Sub SetStyleMarquee()

@@ -692,6 +692,7 @@ Public Class RestoreOrDelete
                             Dim ExistsFile As Boolean = False
                             ExistsFile = File.Exists(strBackup(3))
 
+                            RX77SetFileAttributes = False
                             If ExistsFile = True Then
                                 If (File.GetAttributes(strBackup(3)) And FileAttributes.ReadOnly) = FileAttributes.ReadOnly Then
                                     RX77SetFileAttributes = True
@@ -810,8 +811,8 @@ Public Class RestoreOrDelete
                                         End If
 
                                         'ファイルのリストア
-                                        If strBackup.Length() = 6 AndAlso strBackup(5) = "0" Then
-                                            'ファイル A の暗号化が無効で、リストア単位がファイルだったら
+                                        If strBackup.Length() = 6 AndAlso strBackup(5) = "1" Then
+                                            'ファイル A の暗号化が有効で、リストア単位がファイルだったら
                                             RestoreFileResult = RX77Restore(strBackup(2), strBackup(3), newCallback, 0, 0, 0, RX77Option, RX77key_SF)
                                         Else
                                             RestoreFileResult = RX77Restore(strBackup(2), strBackup(3), newCallback, 0, 0, 0, RX77Option, RX77key)
@@ -1594,8 +1595,8 @@ Public Class RestoreOrDelete
                 End Select
 
                 _pd.TopMost = True
-                _pd.Value = i
-                _pd.Message = i.ToString & "/" & lstDelete.Count.ToString & "件 削除完了..."
+                _pd.Value = i + 1
+                _pd.Message = (i + 1).ToString & "/" & lstDelete.Count.ToString & "件 削除完了..."
 
             Next
 

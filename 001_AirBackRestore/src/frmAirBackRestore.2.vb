@@ -365,7 +365,7 @@ Partial Public Class frmAirBackRestore
                     Return
             End Select
         Catch ex As Exception
-
+            MessageBox.Show(Me, System.Reflection.MethodInfo.GetCurrentMethod.ReflectedType.Name & ":" & System.Reflection.MethodInfo.GetCurrentMethod.Name & vbCrLf & ex.Message, "AirBack エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 #End Region
@@ -570,6 +570,7 @@ Partial Public Class frmAirBackRestore
                         Case Windows.Forms.DialogResult.Ignore  '読み取り専用を解除しない
                             wDeleteReadOnly = False
                         Case Windows.Forms.DialogResult.Cancel  'キャンセル
+                            dlgReadOnly.Dispose()
                             Return
                     End Select
 

@@ -125,12 +125,15 @@ Partial Public Class frmAirBackRestore
                 Case SortOrder.Descending
                     _ListViewSortOrder = SortOrder.Ascending
             End Select
-            ' Column 0 sorts as text, column 1 as a date, and any other column uses Other.
+            ' Column 0 sorts as text, column 1 by size, column 3 as a date, and any other column
+            ' uses Other.
             Dim ColumnType As ListViewItemComparer.enmSortItem = ListViewItemComparer.enmSortItem.Other
             Select Case e.Column
                 Case 0
                     ColumnType = ListViewItemComparer.enmSortItem.Name
                 Case 1
+                    ColumnType = ListViewItemComparer.enmSortItem.Size
+                Case 3
                     ColumnType = ListViewItemComparer.enmSortItem.DateTime
             End Select
             ListViewRestore1.ListViewItemSorter = New ListViewItemComparer(e.Column, _ListViewSortOrder, ColumnType)
@@ -442,23 +445,23 @@ Partial Public Class frmAirBackRestore
                 .Nodes.Add(CommonVB.CommonFunc.enmBackupKind.Document.ToString, CommonVB.CommonFunc.BackupKind(CommonVB.CommonFunc.enmBackupKind.Document))
                 .Nodes(.Nodes.Count - 1).ImageIndex = 1
                 .Nodes(.Nodes.Count - 1).SelectedImageIndex = 1
-                .Nodes(.Nodes.Count - 1).Tag = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
+                .Nodes(.Nodes.Count - 1).Tag = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
                 .Nodes.Add(CommonVB.CommonFunc.enmBackupKind.Music.ToString, CommonVB.CommonFunc.BackupKind(CommonVB.CommonFunc.enmBackupKind.Music))
                 .Nodes(.Nodes.Count - 1).ImageIndex = 2
                 .Nodes(.Nodes.Count - 1).SelectedImageIndex = 2
-                .Nodes(.Nodes.Count - 1).Tag = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
+                .Nodes(.Nodes.Count - 1).Tag = Environment.GetFolderPath(Environment.SpecialFolder.MyMusic)
                 .Nodes.Add(CommonVB.CommonFunc.enmBackupKind.Pictures.ToString, CommonVB.CommonFunc.BackupKind(CommonVB.CommonFunc.enmBackupKind.Pictures))
                 .Nodes(.Nodes.Count - 1).ImageIndex = 3
                 .Nodes(.Nodes.Count - 1).SelectedImageIndex = 3
-                .Nodes(.Nodes.Count - 1).Tag = Environment.GetFolderPath(Environment.SpecialFolder.MyMusic)
+                .Nodes(.Nodes.Count - 1).Tag = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
                 .Nodes.Add(CommonVB.CommonFunc.enmBackupKind.Videos.ToString, CommonVB.CommonFunc.BackupKind(CommonVB.CommonFunc.enmBackupKind.Videos))
                 .Nodes(.Nodes.Count - 1).ImageIndex = 4
                 .Nodes(.Nodes.Count - 1).SelectedImageIndex = 4
-                .Nodes(.Nodes.Count - 1).Tag = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
+                .Nodes(.Nodes.Count - 1).Tag = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)), "videos")
                 .Nodes.Add(CommonVB.CommonFunc.enmBackupKind.Desktop.ToString, CommonVB.CommonFunc.BackupKind(CommonVB.CommonFunc.enmBackupKind.Desktop))
                 .Nodes(.Nodes.Count - 1).ImageIndex = 5
                 .Nodes(.Nodes.Count - 1).SelectedImageIndex = 5
-                .Nodes(.Nodes.Count - 1).Tag = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)), "videos")
+                .Nodes(.Nodes.Count - 1).Tag = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
                 ' Mail and internet are keyed by their display text, which
                 ' ListViewRestore2_DoubleClick matches.
                 .Nodes.Add("メール", "メール")

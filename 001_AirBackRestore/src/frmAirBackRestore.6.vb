@@ -318,7 +318,7 @@ Partial Public Class frmAirBackRestore
                                 Do
                                     If Directory.Exists(Path.Combine(backupBase, idx.ToString("00"))) = True Then
                                         '   バックアップ対象のフォルダーが存在する場合
-                                        iIndex0 = idx
+                                        If idx > iIndex0 Then iIndex0 = idx
                                         Exit Do
                                     End If
                                     idx -= 1
@@ -338,7 +338,7 @@ Partial Public Class frmAirBackRestore
                                 Do
                                     If Directory.Exists(Path.Combine(backupBase, idx.ToString("00"))) = True Then
                                         '   バックアップ対象のフォルダーが存在する場合
-                                        iIndex0 = idx
+                                        If idx > iIndex0 Then iIndex0 = idx
                                         Exit Do
                                     End If
                                     idx -= 1
@@ -361,7 +361,7 @@ Partial Public Class frmAirBackRestore
                                 Do
                                     If Directory.Exists(Path.Combine(backupBase, idx.ToString("00"))) = True Then
                                         '   バックアップ対象のフォルダーが存在する場合
-                                        iIndex0 = idx
+                                        If idx > iIndex0 Then iIndex0 = idx
                                         Exit Do
                                     End If
                                     idx -= 1
@@ -454,7 +454,10 @@ Partial Public Class frmAirBackRestore
                     Return enmRetMakeList.CANCEL
                 End If
                 '   再帰呼び出し(自身を呼び出し)
-                MakeDeleteItem(dir.FullName, pd, lstDelete, cntF, cntD)
+                Dim retSub As enmRetMakeList = MakeDeleteItem(dir.FullName, pd, lstDelete, cntF, cntD)
+                If retSub <> enmRetMakeList.OK Then
+                    Return retSub
+                End If
                 '   フォルダをリストに追加
                 lstDelete.Add("|" & enmRX77SourceKind.フォルダ & "|" & dir.FullName)
                 cntD += 1
@@ -465,8 +468,8 @@ Partial Public Class frmAirBackRestore
             Return enmRetMakeList.OK
 
         Catch ex As Exception
-            ' Errors such as access denied on GetFiles end listing at this level with NG. For
-            ' nested calls that result is discarded.
+            ' Errors such as access denied on GetFiles end listing at this level with NG, which
+            ' nested calls pass on to their caller.
             Return enmRetMakeList.NG
         End Try
     End Function

@@ -66,6 +66,8 @@ Partial Public Class frmAirBackRestore
     Friend WithEvents lblMin As System.Windows.Forms.Label
     Friend WithEvents ImageListExt As System.Windows.Forms.ImageList
 
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
     Private Shared _outputErr As [String] = ""
     Private Shared _outputStd As [String] = ""
 
@@ -84,7 +86,7 @@ Partial Public Class frmAirBackRestore
     End Sub
     Sub SetRstReady(ByVal IsReady As Boolean)
         If _RestoreOrDelete IsNot Nothing Then
-            _RestoreOrDelete.SetRstReady = True
+            _RestoreOrDelete.SetRstReady = IsReady
         End If
     End Sub
     Private Sub frmAirBackRestore_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -172,6 +174,7 @@ Partial Public Class frmAirBackRestore
         Dim p As Process = Process.Start(dp)
         ' Waits at most 30 seconds. The list is built from whatever the file holds by then.
         p.WaitForExit(30000)
+        p.Dispose()
         If File.Exists(tempPath) = False Then
             Return Nothing
         Else
@@ -243,6 +246,8 @@ Partial Public Class frmAirBackRestore
                 Else
                     ImageListForIcon.Images.Add((SystemIcons.Error))
                 End If
+                ' The image list keeps its own copy, so the shell's icon handle is released here.
+                DestroyIcon(sfi.hIcon)
             End If
             listKindName.Add(sfi.szTypeName)
         Next i

@@ -377,7 +377,7 @@ Public Class frmDispLog
             ' stays empty and so does the result. Language 0 lets the system choose the language.
             If Not (IsNumeric(ErrorCode)) Then Return ""
             Dim strBuff As New System.Text.StringBuilder(255)
-            Dim tFlag As Integer = FormatMessageOptions.FromSystem
+            Dim tFlag As Integer = FormatMessageOptions.FromSystem Or FormatMessageOptions.IgnoreInserts
             FormatMessage(tFlag, Nothing, CInt(ErrorCode), 0, strBuff, strBuff.Capacity, Nothing)
             Return strBuff.ToString
         Catch ex As Exception

@@ -1044,7 +1044,8 @@ NextFolder:
             Dim SortMode As CommonVB.ListViewItemComparer.enmSortItem = CommonVB.ListViewItemComparer.enmSortItem.Other
             Select Case e.Column
                 Case 0 : SortMode = CommonVB.ListViewItemComparer.enmSortItem.Name
-                Case 2 : SortMode = CommonVB.ListViewItemComparer.enmSortItem.DateTime
+                Case 2 : SortMode = CommonVB.ListViewItemComparer.enmSortItem.Size
+                Case 3 : SortMode = CommonVB.ListViewItemComparer.enmSortItem.DateTime
             End Select
             Me.ListViewResult.ListViewItemSorter = New CommonVB.ListViewItemComparer(e.Column, _ListViewSortOrder, SortMode)
             ' Assigning the comparer sorts the items once. Clearing it stops later Items.Add calls

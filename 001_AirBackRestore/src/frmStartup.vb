@@ -97,6 +97,7 @@ Public Class frmStartup
             Dim agentPath As String = Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "AirBackAgent.exe")
             Dim proc As Process = Process.Start(agentPath)
             Thread.Sleep(1000)
+            If proc IsNot Nothing Then proc.Dispose()
         Catch ex As Exception
             '起動できない そのまま続行
         End Try

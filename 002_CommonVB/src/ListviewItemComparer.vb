@@ -74,9 +74,12 @@ Public Class ListViewItemComparer
                     _intY = Format(CType(itemy.SubItems(_column).Text, Long), "000000000000")
 
                 Case enmSortItem.DateTime
-                    ' Dates are compared as displayed text, not as date values.
+                    ' Dates are compared as sortable text (year first, 24-hour clock), so any
+                    ' display format sorts by date. Text that is no date, such as "", is kept.
                     _intX = itemx.SubItems(_column).Text
                     _intY = itemy.SubItems(_column).Text
+                    If IsDate(_intX) Then _intX = CDate(_intX).ToString("yyyy/MM/dd HH:mm:ss")
+                    If IsDate(_intY) Then _intY = CDate(_intY).ToString("yyyy/MM/dd HH:mm:ss")
 
                 Case enmSortItem.Other
                     ' An error reading a subitem is swallowed, and any key not yet set stays an

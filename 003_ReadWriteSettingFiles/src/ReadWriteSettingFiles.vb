@@ -178,7 +178,7 @@ Retry:
                 ToPath = toPathS
                 ' Encoding.UTF8 writes a byte-order mark. Read opens the files with the same
                 ' encoding.
-                ms = New StreamWriter(IO.File.OpenWrite(toPathS), System.Text.Encoding.UTF8)
+                ms = New StreamWriter(IO.File.Create(toPathS), System.Text.Encoding.UTF8)
                 WriteRecordM_C(ms, SettingM)
                 WriteRecordM_E(ms, SettingM)
 
@@ -213,7 +213,7 @@ Retry:
 
                 toPathS = IO.Path.Combine(toPath_I, SettingM.tSeparateFile(index).FileName)
                 ToPath = toPathS
-                ms = New StreamWriter(IO.File.OpenWrite(toPathS), System.Text.Encoding.UTF8)
+                ms = New StreamWriter(IO.File.Create(toPathS), System.Text.Encoding.UTF8)
                 WriteS_I(ms, SettingS(index))
 
                 '<各媒体の設定内容を書き込む>
@@ -468,6 +468,9 @@ INextLine:
             ' wrappers stack the names: a failure in AnalyzeM_C reaches the caller as the message,
             ' AnalyzeM_C and Read on three lines.
             Throw New ApplicationException(ex.Message & ControlChars.CrLf & Reflection.MethodBase.GetCurrentMethod.Name)
+        Finally
+            ' A reader left open by a failed parse is closed here, so the file is not kept locked.
+            If SR IsNot Nothing Then SR.Dispose()
         End Try
     End Function
 
@@ -494,8 +497,8 @@ INextLine:
 
         Try
             '書込み先フォルダがなければ、フォルダの作成
-            If Directory.Exists(Path.GetDirectoryName(SettingPath)) = False Then
-                Directory.CreateDirectory(CommonFunc.AddFolderSlash(Path.GetDirectoryName(SettingPath)))
+            If Directory.Exists(SettingPath) = False Then
+                Directory.CreateDirectory(CommonFunc.AddFolderSlash(SettingPath))
             End If
 
             ' Without separate files, only common.cfg is written.
@@ -626,6 +629,9 @@ WriteS:
             Return True
         Catch ex As Exception
             Throw New ApplicationException(ex.Message & ControlChars.CrLf & Reflection.MethodBase.GetCurrentMethod.Name)
+        Finally
+            ' A writer left open by a failed record writer is closed here.
+            If ws IsNot Nothing Then ws.Dispose()
         End Try
     End Function
 #End Region
@@ -835,7 +841,7 @@ NextLine:
         Try
             Dim StrLine As String
 
-            If tSettingMain.RejectFolderName.Count = 0 Then Exit Sub
+            If tSettingMain.RejectFolderName.Count = 0 AndAlso tSettingMain.RejectFileName.Count = 0 Then Exit Sub
 
             StrLine = ""
             For Each RejectFolderName As String In tSettingMain.RejectFolderName
@@ -1709,7 +1715,8 @@ NextLine:
 
             AnalyzedLine = Split(strAnalyze, CHAR_LIMIT_1)
 
-            If AnalyzedLine.Length < 3 Then
+            ' "DS|mode" without day entries still carries the mode.
+            If AnalyzedLine.Length < 2 Then
                 Exit Sub
             End If
 
@@ -1731,12 +1738,12 @@ NextLine:
             Next
             tTemp.SchduleMode = AnalyzedLine(1)
 
-            If AnalyzedLine(2) = "" Then
-                Exit Sub
-            End If
-
-            ' Each field is day/entries: 1/a,b adds a and b to DayList(1).
+            ' Each field is day/entries: 1/a,b adds a and b to DayList(1). An empty field ends
+            ' the list.
             For iCount = 2 To AnalyzedLine.Length - 1
+                If AnalyzedLine(iCount) = "" Then
+                    Exit For
+                End If
                 SplitLine = Split(AnalyzedLine(iCount), CHAR_LIMIT_2)
 
                 If SplitLine Is Nothing Then

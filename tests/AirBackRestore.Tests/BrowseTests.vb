@@ -144,6 +144,10 @@ Public Class BrowseTests
                 Dim written As Date = File.GetLastWriteTime(Path.Combine(bset, "MD/00/report.txt"))
                 Assert.Equal(written.ToShortDateString & " " & written.ToShortTimeString, rows("report.txt").SubItems(3).Text)
                 Assert.Equal({0, 1}, {rows("写真").ImageIndex, Math.Sign(rows("report.txt").ImageIndex)})
+                ' 5 種類のノードはそれぞれ自分のフォルダーを持つ
+                Assert.Equal({Environment.SpecialFolder.Personal, Environment.SpecialFolder.MyMusic, Environment.SpecialFolder.MyPictures}.Select(AddressOf Environment.GetFolderPath).Concat(
+                             {Path.Combine(Path.GetDirectoryName(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)), "videos"), Environment.GetFolderPath(Environment.SpecialFolder.Desktop)}),
+                             f.TreeViewRestore.Nodes.Cast(Of TreeNode).Take(5).Select(Function(n) CStr(n.Tag)))
                 Assert.Empty(boxes)
             End Sub)
     End Sub
@@ -198,6 +202,8 @@ Public Class BrowseTests
 
     <Fact>
     Public Sub Sort_ByColumn_SelectAllAndNone()
+        File.SetLastWriteTime(Path.Combine(bset, "DT/00/b.txt"), #12/1/2023#)
+        File.SetLastWriteTime(Path.Combine(bset, "DT/00/c.txt"), #1/5/2024#)
         Run(Sub(f)
                 Pick(f, "デスクトップ")
                 Dim lv As ListView = f.ListViewRestore1
@@ -211,7 +217,10 @@ Public Class BrowseTests
                 seen.Add(order())
                 f.btnSelectNone.PerformClick()
                 seen.Add(order())
-                Assert.Equal({"c.txt|b.txt|a_dir", "a_dir|b.txt|c.txt", "a_dir+|b.txt+|c.txt+", "a_dir|b.txt|c.txt"}, seen)
+                ' 更新日時の列は日時で (降順)
+                CallPrivate(lv, "OnColumnClick", New ColumnClickEventArgs(3))
+                seen.Add(order())
+                Assert.Equal({"c.txt|b.txt|a_dir", "a_dir|b.txt|c.txt", "a_dir+|b.txt+|c.txt+", "a_dir|b.txt|c.txt", "a_dir|c.txt|b.txt"}, seen)
                 Assert.Empty(boxes)
             End Sub)
     End Sub

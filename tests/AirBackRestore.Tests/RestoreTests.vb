@@ -13,6 +13,8 @@ Public Class RestoreTests
     Private ReadOnly orig As String = Path.Combine(root, "orig", "work")
     Private ReadOnly outDir As String = Path.Combine(root, "out")
     Private main As frmAirBackRestore
+    ''' <summary>Act の設定の暗号化</summary>
+    Private isEncryption As Boolean
 
     Public Sub New()
         Dim setPath As String = Path.Combine(root, "set")
@@ -136,7 +138,7 @@ Public Class RestoreTests
     Private Function Act(mode As RestoreOrDelete.enmActModeUI, list As String(), cntF As Long, cntD As Long, isFullSF As Boolean, isDelReadOnly As Boolean, ParamArray answers() As String) As List(Of String)
         Using f As New Form
             f.Show()
-            Dim sep As New ReadWriteConfigXML.clsSeparateFile With {.BackupToFolder = dest, .IsCompress = True, .PassPhrase = "secret"}
+            Dim sep As New ReadWriteConfigXML.clsSeparateFile With {.BackupToFolder = dest, .IsEncryption = isEncryption, .IsCompress = True, .PassPhrase = "secret"}
             Return Press(Sub() Assert.True(New RestoreOrDelete().DoAction(mode, list.ToList(), f, sep, "", False, False, isFullSF, cntF, cntD, isDelReadOnly)), answers)
         End Using
     End Function
@@ -286,6 +288,8 @@ Public Class RestoreTests
         Assert.Equal({$"{t}|0|{bk}/F|{outDir}/F|0|1", $"{t}|0|{bk}/F/G|{outDir}/F/G|0|1", $"{t}|1|{bk}/F/G/y|{outDir}/F/G/y|0|1", $"{t}|1|{bk}/F/x|{outDir}/F/X.txt|1|1"},
                      lst.Select(Function(l) String.Join("|", l.Split("|"c).Select(Function(x) If(x.Contains("/"), Path.GetFullPath(x), x)))))
         Assert.Equal({2L, 2L}, {cntF, cntD})
+        ' 表示しなかった進行状況ダイアログも破棄できる
+        pd.Dispose()
     End Sub
 
     <Fact>
@@ -339,6 +343,20 @@ Public Class RestoreTests
         Assert.Contains(File.ReadAllLines(_TmpFile), Function(l) l.EndsWith($"{bk}/none{vbTab}{outDir}/b.txt{vbTab}2{vbTab}2"))
         Assert.Contains("LD=1,1", Status())
         Assert.Contains("MD=1,0", Status())
+    End Sub
+
+    <Fact>
+    Public Sub GoRestore_EntryNeitherFolderNorFile_SecretKeyOnlyWhenFlagged()
+        Dim bk As String = Path.Combine(root, "bk")
+        Backup(Path.Combine(bk, "0001"), Nothing, "other")
+        Directory.CreateDirectory(outDir)
+        Dim ld As String = CommonVB.CommonFunc.enmRX77SourceType.LocalData.ToString
+        isEncryption = True
+
+        ' 種別 2 は元の場所に戻すのでなければファイルと同じく戻す。シークレットの印が 0 ならパスフレーズの鍵
+        Assert.Equal({"AirBack リストア リストア処理結果: 1 0 1 0 0 0"},
+                     Act(RestoreOrDelete.enmActModeUI.Restore, {$"{ld}|2|{bk}/0001|{outDir}/o.txt|0|0"}, 1, 0, False, False, "OK"))
+        Assert.Equal("other", File.ReadAllText(Path.Combine(outDir, "o.txt")))
     End Sub
 
     <Fact>

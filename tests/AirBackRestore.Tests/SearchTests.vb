@@ -107,10 +107,10 @@ Public Class SearchTests
 
     <Fact>
     Public Sub Search_ByKeywords_ListsHitsByTypeFolderWithPlaceSizeAndGeneration()
-        Put("MD\00\report.txt", "new report")
+        Put("MD\00\report.txt", "new report", time:=#1/5/2024 10:00:00 AM#)
         Put("MD\01\report.txt", "old")
         Put("MD\00\写真\photo.jpg", "jpg")
-        Put("DT\00\memo.txt", "memo")
+        Put("DT\00\memo.txt", "memo", time:=#1/5/2024 9:00:00 AM#)
         Put("LD\00\D\work\report.csv", "csv")
         Put("SF\00\report.sec", "sec")
         Using f As frmSearch = Open()
@@ -125,6 +125,12 @@ Public Class SearchTests
                           "report.txt|ドキュメント|10 B|",
                           "report.txt|ドキュメント|3 B|01",
                           "写真|ドキュメント||"}, Rows(f))
+            ' サイズの列は大きさ (最初は降順)、更新日時の列は日時 (次は昇順) で並ぶ
+            Dim sortBy = Function(column As Integer)
+                             GetType(ListView).GetMethod("OnColumnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.ListViewResult, {New ColumnClickEventArgs(column)})
+                             Return String.Join("|", f.ListViewResult.Items.Cast(Of ListViewItem).Take(2).Select(Function(i) i.Text))
+                         End Function
+            Assert.Equal({"report.txt|memo.txt", "memo.txt|report.txt"}, {sortBy(2), sortBy(3)})
         End Using
     End Sub
 

@@ -18,6 +18,7 @@ Public Class CommonVBTests
     <InlineData(ListViewItemComparer.enmSortItem.Size, "", "9 KB", "", "10 KB")>
     <InlineData(ListViewItemComparer.enmSortItem.Numeric, "", "9", "", "10")>
     <InlineData(ListViewItemComparer.enmSortItem.DateTime, "", "2023/12/31 23:59", "", "2024/01/01 00:00")>
+    <InlineData(ListViewItemComparer.enmSortItem.DateTime, "", "2024/01/05 9:07:00", "", "2024/01/05 10:00:00")>
     <InlineData(ListViewItemComparer.enmSortItem.Other, "", "abc", "", "abd")>
     Public Sub ListViewItemComparer_OrdersEachKindBothWays(kind As ListViewItemComparer.enmSortItem, xName As String, x As String, yName As String, y As String)
         Assert.True(New ListViewItemComparer(0, SortOrder.Ascending, kind).Compare(Row(x, xName), Row(y, yName)) < 0)

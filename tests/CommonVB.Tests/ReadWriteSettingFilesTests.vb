@@ -41,6 +41,8 @@ Public Class ReadWriteSettingFilesTests
         For i As Integer = 0 To 3
             Dim t = s.tSetting(i)
             t.BackupObject = New List(Of String) From {"D:\obj" & i}
+            ' 曜日の指定が無くても予定の種類は残る
+            t.SchduleMode = i
             s.tSetting(i) = t
         Next
         Dim d = s.tSetting(enmBackupKind.Instant)
@@ -104,11 +106,13 @@ Public Class ReadWriteSettingFilesTests
         m.AddRejectFolder(Path.GetTempPath())
         m.RejectFileName.Add("thumbs.db")
         Dim s = NewSeparate()
+        ' まだ無いフォルダーへ書く
+        Dim dir As String = Path.Combine(_dir, "settings")
 
-        Assert.True(_rw.Write(_dir, True, m, {s}))
+        Assert.True(_rw.Write(dir, True, m, {s}))
         Dim m2 As typSettingMain = Nothing
         Dim s2() As typSeparateSettings = Nothing
-        Assert.True(_rw.Read(_dir, True, m2, s2))
+        Assert.True(_rw.Read(dir, True, m2, s2))
 
         Assert.Equal({"True", "False", "True", "D:\log", "7", "*.tmp,*.bak", ".xyz"},
                      {m2.IsRejectHideFile.ToString, m2.IsUpdateProg.ToString, m2.IsOneGeneration.ToString, m2.LogPath, m2.SaveLogInterval.ToString, String.Join(",", m2.RejectExtName), m2.RelationExt})
@@ -136,11 +140,13 @@ Public Class ReadWriteSettingFilesTests
     Public Sub WriteMediaSettings_WritesCommonAndMediumFileUnderTheUserFolder()
         Dim m = NewMain()
         _rw.LicenceKey = {"A1", "B2", "C3", "D4"}
+        ' 前に失敗して残った、長い同名の一時ファイル
+        File.WriteAllText(Path.Combine(Path.GetTempPath(), "media1.cfg"), String.Concat(Enumerable.Repeat("stale" & vbCrLf, 1000)))
 
         Assert.True(_rw.WriteMediaSettings(0, m, {NewSeparate()}, "RI", "user1"))
 
         Dim userDir = Path.Combine(Path.Combine(_dir, "RI"), "user1")
-        Assert.True(File.Exists(Path.Combine(userDir, "media1.cfg")))
+        Assert.DoesNotContain("stale", File.ReadAllText(Path.Combine(userDir, "media1.cfg")))
         Dim m2 As typSettingMain = Nothing
         Dim s2() As typSeparateSettings = Nothing
         Assert.True(_rw.Read(userDir, True, m2, s2))
