@@ -50,43 +50,43 @@ Public Class ListViewItemComparer
             Dim itemx As ListViewItem = CType(x, ListViewItem)
             Dim itemy As ListViewItem = CType(y, ListViewItem)
 
-            Dim _intX As String = ""
-            Dim _intY As String = ""
+            Dim keyX As String = ""
+            Dim keyY As String = ""
 
             ' Select Sort Control
             Select Case _eSortItem
                 Case enmSortItem.Name
                     ' The subitem Name comes before its text, so rows group by Name first and then
                     ' by text.
-                    _intX = itemx.SubItems(_column).Name & itemx.SubItems(_column).Text
-                    _intY = itemy.SubItems(_column).Name & itemy.SubItems(_column).Text
+                    keyX = itemx.SubItems(_column).Name & itemx.SubItems(_column).Text
+                    keyY = itemy.SubItems(_column).Name & itemy.SubItems(_column).Text
 
                 Case enmSortItem.Size
                     ' Strip "KB" and left-pad to 32 characters so digit count decides order: "9
                     ' KB" becomes 31 spaces plus "9", which sorts before 30 spaces plus "10".
-                    _intX = Right$(Space$(32) & itemx.SubItems(_column).Text.Replace("KB", "").Trim, 32)
-                    _intY = Right$(Space$(32) & itemy.SubItems(_column).Text.Replace("KB", "").Trim, 32)
+                    keyX = Right$(Space$(32) & itemx.SubItems(_column).Text.Replace("KB", "").Trim, 32)
+                    keyY = Right$(Space$(32) & itemy.SubItems(_column).Text.Replace("KB", "").Trim, 32)
 
                 Case enmSortItem.Numeric
                     ' Zero-pad to 12 digits so text order matches numeric order, e.g. 42 becomes
                     ' "000000000042". Text that does not convert to Long throws.
-                    _intX = Format(CType(itemx.SubItems(_column).Text, Long), "000000000000")
-                    _intY = Format(CType(itemy.SubItems(_column).Text, Long), "000000000000")
+                    keyX = Format(CType(itemx.SubItems(_column).Text, Long), "000000000000")
+                    keyY = Format(CType(itemy.SubItems(_column).Text, Long), "000000000000")
 
                 Case enmSortItem.DateTime
                     ' Dates are compared as sortable text (year first, 24-hour clock), so any
                     ' display format sorts by date. Text that is no date, such as "", is kept.
-                    _intX = itemx.SubItems(_column).Text
-                    _intY = itemy.SubItems(_column).Text
-                    If IsDate(_intX) Then _intX = CDate(_intX).ToString("yyyy/MM/dd HH:mm:ss")
-                    If IsDate(_intY) Then _intY = CDate(_intY).ToString("yyyy/MM/dd HH:mm:ss")
+                    keyX = itemx.SubItems(_column).Text
+                    keyY = itemy.SubItems(_column).Text
+                    If IsDate(keyX) Then keyX = CDate(keyX).ToString("yyyy/MM/dd HH:mm:ss")
+                    If IsDate(keyY) Then keyY = CDate(keyY).ToString("yyyy/MM/dd HH:mm:ss")
 
                 Case enmSortItem.Other
                     ' An error reading a subitem is swallowed, and any key not yet set stays an
                     ' empty string.
                     Try
-                        _intX = itemx.SubItems(_column).Text
-                        _intY = itemy.SubItems(_column).Text
+                        keyX = itemx.SubItems(_column).Text
+                        keyY = itemy.SubItems(_column).Text
                     Catch ex As Exception
                         'Empty
                     End Try
@@ -97,11 +97,11 @@ Public Class ListViewItemComparer
                 ' Any other order value leaves Compare at its default of 0.
                 Case SortOrder.Ascending
                     ' Compare the two items.
-                    Compare = [String].Compare(_intX, _intY)
+                    Compare = [String].Compare(keyX, keyY)
 
                 Case SortOrder.Descending
                     ' Compare the two items.
-                    Compare = [String].Compare(_intY, _intX)
+                    Compare = [String].Compare(keyY, keyX)
             End Select
 
         Catch ex As Exception
