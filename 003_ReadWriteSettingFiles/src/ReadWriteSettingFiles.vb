@@ -126,9 +126,9 @@ NextStep:
                                        Optional ByVal isWriteOnlyMain As Boolean = False, _
                                        Optional ByRef msgErr As String = "") As Boolean
 
-        Dim ms As StreamWriter = Nothing
+        Dim sw As StreamWriter = Nothing
         Dim ToPathMedia As String = ""
-        Dim toPathS As String = ""
+        Dim tempFile As String = ""
         Dim StrLine As String = ""
         Dim ToPath As String = ""
 
@@ -171,16 +171,16 @@ Retry:
                     'まず、common.cfgの書込みを行う
                 End If
 
-                Dim toPath_I As String = IO.Path.GetTempPath()
-                toPathS = IO.Path.Combine(toPath_I, "common.cfg")
+                Dim tempFolder As String = IO.Path.GetTempPath()
+                tempFile = IO.Path.Combine(tempFolder, "common.cfg")
                 ' ToPath follows the file being handled so the error dialog names it: first the
                 ' user folder, then the temp common.cfg, then the temp media file.
-                ToPath = toPathS
+                ToPath = tempFile
                 ' Encoding.UTF8 writes a byte-order mark. Read opens the files with the same
                 ' encoding.
-                ms = New StreamWriter(IO.File.Create(toPathS), System.Text.Encoding.UTF8)
-                WriteRecordM_C(ms, SettingM)
-                WriteRecordM_E(ms, SettingM)
+                sw = New StreamWriter(IO.File.Create(tempFile), System.Text.Encoding.UTF8)
+                WriteRecordM_C(sw, SettingM)
+                WriteRecordM_E(sw, SettingM)
 
                 'AirBackバージョン, リストア済情報書き込み
                 With SettingM.tSeparateFile(index)
@@ -197,9 +197,9 @@ Retry:
                               .Comment.Replace(ControlChars.CrLf, Chr(&H1E)) 'コメント内の改行は文字(RS = &H1E = 30)に変換
                 End With
 
-                ms.WriteLine(StrLine)
-                ms.Close()
-                ms.Dispose()
+                sw.WriteLine(StrLine)
+                sw.Close()
+                sw.Dispose()
 
                 IO.File.Copy(ToPath, IO.Path.Combine(ToPathMedia, IO.Path.Combine(UserName, "common.cfg")), True)
                 IO.File.Delete(ToPath)
@@ -211,68 +211,68 @@ Retry:
                     Return True
                 End If
 
-                toPathS = IO.Path.Combine(toPath_I, SettingM.tSeparateFile(index).FileName)
-                ToPath = toPathS
-                ms = New StreamWriter(IO.File.Create(toPathS), System.Text.Encoding.UTF8)
-                WriteS_I(ms, SettingS(index))
+                tempFile = IO.Path.Combine(tempFolder, SettingM.tSeparateFile(index).FileName)
+                ToPath = tempFile
+                sw = New StreamWriter(IO.File.Create(tempFile), System.Text.Encoding.UTF8)
+                WriteS_I(sw, SettingS(index))
 
                 '<各媒体の設定内容を書き込む>
                 '  ※バックアップする設定の場合書きこむ。
                 '•	バックアップするが書かれていない場合は、その媒体のファイルは作成してはならない。
                 '•	ドキュメント保存先が空の場合は、バックアップしない。
-                If WriteS_Common(ms, enmBackupKind.Instant, SettingS(index).tSetting(enmBackupKind.Instant)) Then
-                    WriteS_DF(ms, enmBackupKind.Instant, SettingS(index).tSetting(enmBackupKind.Instant))
-                    WriteS_RD(ms, enmBackupKind.Instant, SettingS(index).tSetting(enmBackupKind.Instant))
-                    WriteS_RF(ms, enmBackupKind.Instant, SettingS(index).tSetting(enmBackupKind.Instant))
-                    WriteS_DS(ms, enmBackupKind.Instant, SettingS(index).tSetting(enmBackupKind.Instant))
+                If WriteS_Common(sw, enmBackupKind.Instant, SettingS(index).tSetting(enmBackupKind.Instant)) Then
+                    WriteS_DF(sw, enmBackupKind.Instant, SettingS(index).tSetting(enmBackupKind.Instant))
+                    WriteS_RD(sw, enmBackupKind.Instant, SettingS(index).tSetting(enmBackupKind.Instant))
+                    WriteS_RF(sw, enmBackupKind.Instant, SettingS(index).tSetting(enmBackupKind.Instant))
+                    WriteS_DS(sw, enmBackupKind.Instant, SettingS(index).tSetting(enmBackupKind.Instant))
                 End If
 
-                If WriteS_Common(ms, enmBackupKind.EveryWeek, SettingS(index).tSetting(enmBackupKind.EveryWeek)) Then
-                    WriteS_DF(ms, enmBackupKind.EveryWeek, SettingS(index).tSetting(enmBackupKind.EveryWeek))
-                    WriteS_RD(ms, enmBackupKind.EveryWeek, SettingS(index).tSetting(enmBackupKind.EveryWeek))
-                    WriteS_RF(ms, enmBackupKind.EveryWeek, SettingS(index).tSetting(enmBackupKind.EveryWeek))
-                    WriteS_DS(ms, enmBackupKind.EveryWeek, SettingS(index).tSetting(enmBackupKind.EveryWeek))
+                If WriteS_Common(sw, enmBackupKind.EveryWeek, SettingS(index).tSetting(enmBackupKind.EveryWeek)) Then
+                    WriteS_DF(sw, enmBackupKind.EveryWeek, SettingS(index).tSetting(enmBackupKind.EveryWeek))
+                    WriteS_RD(sw, enmBackupKind.EveryWeek, SettingS(index).tSetting(enmBackupKind.EveryWeek))
+                    WriteS_RF(sw, enmBackupKind.EveryWeek, SettingS(index).tSetting(enmBackupKind.EveryWeek))
+                    WriteS_DS(sw, enmBackupKind.EveryWeek, SettingS(index).tSetting(enmBackupKind.EveryWeek))
                 End If
 
-                If WriteS_Common(ms, enmBackupKind.Regularly, SettingS(index).tSetting(enmBackupKind.Regularly)) Then
-                    WriteS_DF(ms, enmBackupKind.Regularly, SettingS(index).tSetting(enmBackupKind.Regularly))
-                    WriteS_RD(ms, enmBackupKind.Regularly, SettingS(index).tSetting(enmBackupKind.Regularly))
-                    WriteS_RF(ms, enmBackupKind.Regularly, SettingS(index).tSetting(enmBackupKind.Regularly))
-                    WriteS_DS(ms, enmBackupKind.Regularly, SettingS(index).tSetting(enmBackupKind.Regularly))
+                If WriteS_Common(sw, enmBackupKind.Regularly, SettingS(index).tSetting(enmBackupKind.Regularly)) Then
+                    WriteS_DF(sw, enmBackupKind.Regularly, SettingS(index).tSetting(enmBackupKind.Regularly))
+                    WriteS_RD(sw, enmBackupKind.Regularly, SettingS(index).tSetting(enmBackupKind.Regularly))
+                    WriteS_RF(sw, enmBackupKind.Regularly, SettingS(index).tSetting(enmBackupKind.Regularly))
+                    WriteS_DS(sw, enmBackupKind.Regularly, SettingS(index).tSetting(enmBackupKind.Regularly))
                 End If
 
-                If WriteS_Common(ms, enmBackupKind.Timer, SettingS(index).tSetting(enmBackupKind.Timer)) Then
-                    WriteS_DF(ms, enmBackupKind.Timer, SettingS(index).tSetting(enmBackupKind.Timer))
-                    WriteS_RD(ms, enmBackupKind.Timer, SettingS(index).tSetting(enmBackupKind.Timer))
-                    WriteS_RF(ms, enmBackupKind.Timer, SettingS(index).tSetting(enmBackupKind.Timer))
-                    WriteS_DS(ms, enmBackupKind.Timer, SettingS(index).tSetting(enmBackupKind.Timer))
+                If WriteS_Common(sw, enmBackupKind.Timer, SettingS(index).tSetting(enmBackupKind.Timer)) Then
+                    WriteS_DF(sw, enmBackupKind.Timer, SettingS(index).tSetting(enmBackupKind.Timer))
+                    WriteS_RD(sw, enmBackupKind.Timer, SettingS(index).tSetting(enmBackupKind.Timer))
+                    WriteS_RF(sw, enmBackupKind.Timer, SettingS(index).tSetting(enmBackupKind.Timer))
+                    WriteS_DS(sw, enmBackupKind.Timer, SettingS(index).tSetting(enmBackupKind.Timer))
                 End If
 
-                If WriteS_SM(ms, enmBackupKind.Mailer, SettingS(index).tSetting(enmBackupKind.Mailer)) Then
-                    WriteS_DM(ms, enmBackupKind.Mailer, SettingS(index).tSetting(enmBackupKind.Mailer))
-                    WriteS_DS(ms, enmBackupKind.Mailer, SettingS(index).tSetting(enmBackupKind.Mailer))
+                If WriteS_SM(sw, enmBackupKind.Mailer, SettingS(index).tSetting(enmBackupKind.Mailer)) Then
+                    WriteS_DM(sw, enmBackupKind.Mailer, SettingS(index).tSetting(enmBackupKind.Mailer))
+                    WriteS_DS(sw, enmBackupKind.Mailer, SettingS(index).tSetting(enmBackupKind.Mailer))
                 End If
 
-                If WriteS_SB(ms, enmBackupKind.Browser, SettingS(index).tSetting(enmBackupKind.Browser)) Then
-                    WriteS_DB(ms, enmBackupKind.Browser, SettingS(index).tSetting(enmBackupKind.Browser))
-                    WriteS_DS(ms, enmBackupKind.Browser, SettingS(index).tSetting(enmBackupKind.Browser))
+                If WriteS_SB(sw, enmBackupKind.Browser, SettingS(index).tSetting(enmBackupKind.Browser)) Then
+                    WriteS_DB(sw, enmBackupKind.Browser, SettingS(index).tSetting(enmBackupKind.Browser))
+                    WriteS_DS(sw, enmBackupKind.Browser, SettingS(index).tSetting(enmBackupKind.Browser))
                 End If
 
                 ' Folder-instruction entries are written in list order, and Read appends them in
                 ' file order, so their order survives a save and reload.
                 For Each tSetting As typSetting In SettingS(index).tSetting
                     If tSetting.BackupKind = enmBackupKind.FolderInstruction Then
-                        If WriteS_Common(ms, enmBackupKind.FolderInstruction, tSetting) Then
-                            WriteS_DF(ms, enmBackupKind.FolderInstruction, tSetting)
-                            WriteS_RD(ms, enmBackupKind.FolderInstruction, tSetting)
-                            WriteS_RF(ms, enmBackupKind.FolderInstruction, tSetting)
-                            WriteS_DS(ms, enmBackupKind.FolderInstruction, tSetting)
+                        If WriteS_Common(sw, enmBackupKind.FolderInstruction, tSetting) Then
+                            WriteS_DF(sw, enmBackupKind.FolderInstruction, tSetting)
+                            WriteS_RD(sw, enmBackupKind.FolderInstruction, tSetting)
+                            WriteS_RF(sw, enmBackupKind.FolderInstruction, tSetting)
+                            WriteS_DS(sw, enmBackupKind.FolderInstruction, tSetting)
                         End If
                     End If
                 Next
 
-                ms.Close()
-                ms.Dispose()
+                sw.Close()
+                sw.Dispose()
 
                 IO.File.Copy(ToPath, IO.Path.Combine(IO.Path.Combine(ToPathMedia, UserName), SettingM.tSeparateFile(index).FileName), True)
                 IO.File.Delete(ToPath)
@@ -298,9 +298,9 @@ Retry:
         Finally
             ' This also runs after a normal close; closing an already disposed StreamWriter again
             ' has no effect.
-            If ms Is Nothing = False Then
-                ms.Close()
-                ms.Dispose()
+            If sw Is Nothing = False Then
+                sw.Close()
+                sw.Dispose()
             End If
         End Try
     End Function
@@ -489,11 +489,10 @@ INextLine:
     Public Function Write(ByVal SettingPath As String, ByVal IsWriteSeparate As Boolean, _
                           ByVal tSettingMain As typSettingMain, ByVal tSettingsSeparate() As typSeparateSettings, _
                           Optional ByVal IndexTabOfBackupFrom As Integer = -1) As Boolean
-        Dim ms As StreamReader = Nothing
         Dim ws As StreamWriter = Nothing
-        Dim Lines() As String
-        Dim MaxLine As Integer
-        Dim minLine As Integer
+        Dim tempFiles() As String
+        Dim lastIndex As Integer
+        Dim firstIndex As Integer
 
         Try
             '書込み先フォルダがなければ、フォルダの作成
@@ -509,78 +508,75 @@ INextLine:
             If tSettingsSeparate Is Nothing Then Return False
 
             '設定ファイル ReDim
-            ReDim Lines(tSettingsSeparate.Length - 1)
+            ReDim tempFiles(tSettingsSeparate.Length - 1)
 
-            ' Lines holds one temp file per medium index. Slots outside minLine..MaxLine stay
+            ' tempFiles holds one temp file per medium index. Slots outside firstIndex..lastIndex stay
             ' Nothing and the copy loop skips them, so the files of other media are left as they
             ' are. Example: with three media and IndexTabOfBackupFrom 1, only
             ' tSettingsSeparate(1).FileName is written. The index must be below
             ' tSettingsSeparate.Length.
             If IndexTabOfBackupFrom >= 0 Then
-                minLine = IndexTabOfBackupFrom
-                MaxLine = IndexTabOfBackupFrom
+                firstIndex = IndexTabOfBackupFrom
+                lastIndex = IndexTabOfBackupFrom
             Else
-                minLine = 0
-                MaxLine = tSettingsSeparate.Length - 1
+                firstIndex = 0
+                lastIndex = tSettingsSeparate.Length - 1
             End If
 
-            For iLine As Integer = minLine To MaxLine
+            For iMedia As Integer = firstIndex To lastIndex
                 ' An entry whose FileName is Nothing or empty produces no file and leaves its
-                ' Lines slot Nothing.
-                If tSettingsSeparate(iLine).FileName Is Nothing = False Then
-                    If tSettingsSeparate(iLine).FileName = "" Then GoTo NextWrite
+                ' tempFiles slot Nothing.
+                If tSettingsSeparate(iMedia).FileName Is Nothing = False Then
+                    If tSettingsSeparate(iMedia).FileName = "" Then GoTo NextWrite
 
-                    Dim iFolderSave As Integer = 0
-                    Dim iMailer As Integer = 0
-                    Dim b As Boolean = True
 
                     ' GetTempFileName creates a unique empty file. The content is written there
                     ' and copied over the target afterwards.
-                    Lines(iLine) = My.Computer.FileSystem.GetTempFileName()
-                    ws = New StreamWriter(IO.File.OpenWrite(Lines(iLine)), System.Text.Encoding.UTF8)
+                    tempFiles(iMedia) = My.Computer.FileSystem.GetTempFileName()
+                    ws = New StreamWriter(IO.File.OpenWrite(tempFiles(iMedia)), System.Text.Encoding.UTF8)
 
                     '分割媒体の設定
-                    WriteS_I(ws, tSettingsSeparate(iLine))
+                    WriteS_I(ws, tSettingsSeparate(iMedia))
 
                     '各分割媒体の設定の書き込み
-                    If WriteS_Common(ws, enmBackupKind.Instant, tSettingsSeparate(iLine).tSetting(enmBackupKind.Instant)) Then
-                        WriteS_DF(ws, enmBackupKind.Instant, tSettingsSeparate(iLine).tSetting(enmBackupKind.Instant))
-                        WriteS_RD(ws, enmBackupKind.Instant, tSettingsSeparate(iLine).tSetting(enmBackupKind.Instant))
-                        WriteS_RF(ws, enmBackupKind.Instant, tSettingsSeparate(iLine).tSetting(enmBackupKind.Instant))
-                        WriteS_DS(ws, enmBackupKind.Instant, tSettingsSeparate(iLine).tSetting(enmBackupKind.Instant))
+                    If WriteS_Common(ws, enmBackupKind.Instant, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Instant)) Then
+                        WriteS_DF(ws, enmBackupKind.Instant, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Instant))
+                        WriteS_RD(ws, enmBackupKind.Instant, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Instant))
+                        WriteS_RF(ws, enmBackupKind.Instant, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Instant))
+                        WriteS_DS(ws, enmBackupKind.Instant, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Instant))
                     End If
 
-                    If WriteS_Common(ws, enmBackupKind.EveryWeek, tSettingsSeparate(iLine).tSetting(enmBackupKind.EveryWeek)) Then
-                        WriteS_DF(ws, enmBackupKind.EveryWeek, tSettingsSeparate(iLine).tSetting(enmBackupKind.EveryWeek))
-                        WriteS_RD(ws, enmBackupKind.EveryWeek, tSettingsSeparate(iLine).tSetting(enmBackupKind.EveryWeek))
-                        WriteS_RF(ws, enmBackupKind.EveryWeek, tSettingsSeparate(iLine).tSetting(enmBackupKind.EveryWeek))
-                        WriteS_DS(ws, enmBackupKind.EveryWeek, tSettingsSeparate(iLine).tSetting(enmBackupKind.EveryWeek))
+                    If WriteS_Common(ws, enmBackupKind.EveryWeek, tSettingsSeparate(iMedia).tSetting(enmBackupKind.EveryWeek)) Then
+                        WriteS_DF(ws, enmBackupKind.EveryWeek, tSettingsSeparate(iMedia).tSetting(enmBackupKind.EveryWeek))
+                        WriteS_RD(ws, enmBackupKind.EveryWeek, tSettingsSeparate(iMedia).tSetting(enmBackupKind.EveryWeek))
+                        WriteS_RF(ws, enmBackupKind.EveryWeek, tSettingsSeparate(iMedia).tSetting(enmBackupKind.EveryWeek))
+                        WriteS_DS(ws, enmBackupKind.EveryWeek, tSettingsSeparate(iMedia).tSetting(enmBackupKind.EveryWeek))
                     End If
 
-                    If WriteS_Common(ws, enmBackupKind.Regularly, tSettingsSeparate(iLine).tSetting(enmBackupKind.Regularly)) Then
-                        WriteS_DF(ws, enmBackupKind.Regularly, tSettingsSeparate(iLine).tSetting(enmBackupKind.Regularly))
-                        WriteS_RD(ws, enmBackupKind.Regularly, tSettingsSeparate(iLine).tSetting(enmBackupKind.Regularly))
-                        WriteS_RF(ws, enmBackupKind.Regularly, tSettingsSeparate(iLine).tSetting(enmBackupKind.Regularly))
-                        WriteS_DS(ws, enmBackupKind.Regularly, tSettingsSeparate(iLine).tSetting(enmBackupKind.Regularly))
+                    If WriteS_Common(ws, enmBackupKind.Regularly, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Regularly)) Then
+                        WriteS_DF(ws, enmBackupKind.Regularly, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Regularly))
+                        WriteS_RD(ws, enmBackupKind.Regularly, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Regularly))
+                        WriteS_RF(ws, enmBackupKind.Regularly, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Regularly))
+                        WriteS_DS(ws, enmBackupKind.Regularly, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Regularly))
                     End If
 
-                    If WriteS_Common(ws, enmBackupKind.Timer, tSettingsSeparate(iLine).tSetting(enmBackupKind.Timer)) Then
-                        WriteS_DF(ws, enmBackupKind.Timer, tSettingsSeparate(iLine).tSetting(enmBackupKind.Timer))
-                        WriteS_RD(ws, enmBackupKind.Timer, tSettingsSeparate(iLine).tSetting(enmBackupKind.Timer))
-                        WriteS_RF(ws, enmBackupKind.Timer, tSettingsSeparate(iLine).tSetting(enmBackupKind.Timer))
-                        WriteS_DS(ws, enmBackupKind.Timer, tSettingsSeparate(iLine).tSetting(enmBackupKind.Timer))
+                    If WriteS_Common(ws, enmBackupKind.Timer, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Timer)) Then
+                        WriteS_DF(ws, enmBackupKind.Timer, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Timer))
+                        WriteS_RD(ws, enmBackupKind.Timer, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Timer))
+                        WriteS_RF(ws, enmBackupKind.Timer, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Timer))
+                        WriteS_DS(ws, enmBackupKind.Timer, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Timer))
                     End If
 
-                    If WriteS_SM(ws, enmBackupKind.Mailer, tSettingsSeparate(iLine).tSetting(enmBackupKind.Mailer)) Then
-                        WriteS_DM(ws, enmBackupKind.Mailer, tSettingsSeparate(iLine).tSetting(enmBackupKind.Mailer))
-                        WriteS_DS(ws, enmBackupKind.Mailer, tSettingsSeparate(iLine).tSetting(enmBackupKind.Mailer))
+                    If WriteS_SM(ws, enmBackupKind.Mailer, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Mailer)) Then
+                        WriteS_DM(ws, enmBackupKind.Mailer, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Mailer))
+                        WriteS_DS(ws, enmBackupKind.Mailer, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Mailer))
                     End If
-                    If WriteS_SB(ws, enmBackupKind.Browser, tSettingsSeparate(iLine).tSetting(enmBackupKind.Browser)) Then
-                        WriteS_DB(ws, enmBackupKind.Browser, tSettingsSeparate(iLine).tSetting(enmBackupKind.Browser))
-                        WriteS_DS(ws, enmBackupKind.Browser, tSettingsSeparate(iLine).tSetting(enmBackupKind.Browser))
+                    If WriteS_SB(ws, enmBackupKind.Browser, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Browser)) Then
+                        WriteS_DB(ws, enmBackupKind.Browser, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Browser))
+                        WriteS_DS(ws, enmBackupKind.Browser, tSettingsSeparate(iMedia).tSetting(enmBackupKind.Browser))
                     End If
 
-                    For Each tSetting As typSetting In tSettingsSeparate(iLine).tSetting
+                    For Each tSetting As typSetting In tSettingsSeparate(iMedia).tSetting
                         If tSetting.BackupKind = enmBackupKind.FolderInstruction Then
                             If WriteS_Common(ws, enmBackupKind.FolderInstruction, tSetting) Then
                                 WriteS_DF(ws, enmBackupKind.FolderInstruction, tSetting)
@@ -598,11 +594,11 @@ NextWrite:
 
             ' Copying starts only after every temp file is complete. Each target is overwritten
             ' and its temp file is then removed.
-            For iLine2 As Integer = 0 To Lines.Length - 1
-                If Lines(iLine2) Is Nothing = False Then
-                    If Lines(iLine2) = "" Then GoTo NextWrite2
-                    IO.File.Copy(Lines(iLine2), IO.Path.Combine(SettingPath, tSettingsSeparate(iLine2).FileName), True)
-                    IO.File.Delete(Lines(iLine2))
+            For iMedia As Integer = 0 To tempFiles.Length - 1
+                If tempFiles(iMedia) Is Nothing = False Then
+                    If tempFiles(iMedia) = "" Then GoTo NextWrite2
+                    IO.File.Copy(tempFiles(iMedia), IO.Path.Combine(SettingPath, tSettingsSeparate(iMedia).FileName), True)
+                    IO.File.Delete(tempFiles(iMedia))
                 End If
 NextWrite2:
             Next
@@ -610,7 +606,6 @@ NextWrite2:
 ' common.cfg is written last, after the media files, and holds every F record with PassPhrase as
 ' stored.
 WriteS:
-            Dim IsIni As Boolean = False
             '共通設定の書込み
             Dim setFile As String = My.Computer.FileSystem.GetTempFileName
 
@@ -1264,11 +1259,11 @@ NextLine:
     '　機能：受け取ったBoolean型の値を文字列に変換する
     '　戻値：True        O   Booleanの値が、Trueであれば"1"を False であれば"0"を返す
     '-----------------------------------------------------------------------------
-    Private Function ChgBoolToBin(ByVal IsVale As Boolean) As String
+    Private Function ChgBoolToBin(ByVal IsValue As Boolean) As String
         Try
-            If IsVale = False Then
+            If IsValue = False Then
                 Return "0"
-            ElseIf IsVale = True Then
+            ElseIf IsValue = True Then
                 Return "1"
             Else
                 Return "0"
@@ -1325,7 +1320,7 @@ NextLine:
     '　　　：tReadSeparate  O   読込んだ設定
     '　戻値：なし
     '-----------------------------------------------------------------------------
-    Private Sub AnalyzeS_I(ByVal strAnalyze As String, ByVal MeName As String, ByRef tReadSeparate As typSeparateSettings)
+    Private Sub AnalyzeS_I(ByVal strAnalyze As String, ByVal FileName As String, ByRef tReadSeparate As typSeparateSettings)
         Try
             Dim AnalyzedLine() As String
             AnalyzedLine = Split(strAnalyze, CHAR_LIMIT_1)
@@ -1336,7 +1331,7 @@ NextLine:
                 Exit Sub
             End If
 
-            tReadSeparate.FileName = MeName
+            tReadSeparate.FileName = FileName
             tReadSeparate.FileVersion = AnalyzedLine(1)
             tReadSeparate.TotalUpdate = CInt(AnalyzedLine(2))
             tReadSeparate.SepareteUpdate = CInt(AnalyzedLine(3))
@@ -1405,7 +1400,7 @@ NextLine:
             If AnalyzedLine.Length > 5 Then
                 tSetting.TimeStampFAT = CUShort(AnalyzedLine(5))
             Else
-                tSetting.TimeStampFAT = 0
+                tSetting.TimeStampFAT = CommonFunc.enmTimeStampFAT.No
             End If
 
             '上級者の媒体の場合は、Listにaddする。
@@ -1555,7 +1550,7 @@ NextLine:
                         If IsNumeric(AnalyzedLine(iCount + 2)) Then
                             tSetting.TimeStampFAT = AnalyzedLine(iCount + 2)
                         Else
-                            tSetting.TimeStampFAT = 0
+                            tSetting.TimeStampFAT = CommonFunc.enmTimeStampFAT.No
                         End If
                     End If
                 Case enmBackupKind.Browser
@@ -1576,7 +1571,7 @@ NextLine:
                         If IsNumeric(AnalyzedLine(iCount + 2)) Then
                             tSetting.TimeStampFAT = AnalyzedLine(iCount + 2)
                         Else
-                            tSetting.TimeStampFAT = 0
+                            tSetting.TimeStampFAT = CommonFunc.enmTimeStampFAT.No
                         End If
                     End If
             End Select
@@ -1615,7 +1610,7 @@ NextLine:
                 ' file (cntDF = n - 1 after the increment) goes to tSetting(6 + cntDF): the first
                 ' to index 6, the third to index 8. This relies on each DF coming after the SF
                 ' line that appended its entry.
-                tTemp = tReadSeparate.tSetting(6 + cntDF).CloneCopy()
+                tTemp = tReadSeparate.tSetting(enmBackupKind.FolderInstruction + cntDF).CloneCopy()
             Else
                 tTemp = tReadSeparate.tSetting(enmFMB).CloneCopy()
             End If
@@ -1628,7 +1623,7 @@ NextLine:
             tTemp.SecurityMode = ChgBinToBool(AnalyzedLine(4))
 
             If enmFMB = enmBackupKind.FolderInstruction Then
-                tReadSeparate.tSetting(6 + cntDF) = tTemp.CloneCopy
+                tReadSeparate.tSetting(enmBackupKind.FolderInstruction + cntDF) = tTemp.CloneCopy
             Else
                 tReadSeparate.tSetting(enmFMB) = tTemp.CloneCopy
             End If
@@ -2144,7 +2139,7 @@ NextLine:
             Me.BackupObject = New List(Of String)
             Me.BackupSpeed = 3
             Me.AutoCompleter = 2
-            Me.TimeStampFAT = 1
+            Me.TimeStampFAT = CommonFunc.enmTimeStampFAT.Yes
             Me.IsNotRejectTrash = New List(Of Boolean)
             Me.RejectFolder = New List(Of String)
             Me.RejectFile = New List(Of String)
