@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Text
 Imports System.Diagnostics
 Imports System.Runtime.InteropServices
-Imports AccessLog.clsAccessLog
+Imports AccessLog.AccessLog
 imports ReadWriteXML.ReadWriteConfigXML
 Imports CommonVB
 Imports CommonVB.CommonFunc

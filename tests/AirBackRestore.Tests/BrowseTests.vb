@@ -11,7 +11,7 @@ Public Class BrowseTests
     Implements IDisposable
 
     Private ReadOnly root As String = Path.Combine(Path.GetTempPath(), "ABB_" & Guid.NewGuid.ToString("N"))
-    ''' <summary>バックアップセット: &lt;BackupToFolder&gt;/RI/&lt;ユーザー&gt; (design.md 1)</summary>
+    ''' <summary>バックアップセット: &lt;BackupToFolder&gt;/RI/&lt;ユーザー&gt;</summary>
     Private ReadOnly bset As String = Path.Combine(root, "E", "RI", Environment.UserName)
     Private ReadOnly boxes As New List(Of String)
     Private answer As DialogResult = DialogResult.OK
@@ -161,7 +161,7 @@ Public Class BrowseTests
                     b.PerformClick()
                     seen.Add(state())
                 Next
-                ' メールとインターネットは設定の種類の名前から世代を見る (design.md 1)
+                ' メールとインターネットは設定の種類の名前から世代を見る
                 Pick(f, "インターネット")
                 f.btnPanel4Next.PerformClick()
                 seen.Add(state())
@@ -325,7 +325,7 @@ Public Class BrowseTests
         End Using
     End Sub
 
-    ''' <summary>ソースの種類 n は FIX_DIR(n) のフォルダー (design.md 2)。PC モードでは RI\ユーザーの下</summary>
+    ''' <summary>ソースの種類 n は FIX_DIR(n) のフォルダー。PC モードでは RI\ユーザーの下</summary>
     <Fact>
     Public Sub GetTargetBase_PutsEachSourceTypeInItsFixDirFolder()
         Using f As New frmAirBackRestore

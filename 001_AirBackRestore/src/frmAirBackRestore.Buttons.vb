@@ -6,8 +6,7 @@ Imports CommonVB.CommonFunc
 Imports System.ServiceProcess
 Imports Microsoft.Win32
 Imports System.Diagnostics
-Imports AccessLog.ClsAccessLog
-Imports <xmlns:ns="Environment.txt">
+Imports AccessLog.AccessLog
 
 Partial Public Class frmAirBackRestore
     Inherits Form
