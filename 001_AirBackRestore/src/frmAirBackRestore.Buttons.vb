@@ -437,14 +437,14 @@ Partial Public Class frmAirBackRestore
                     Dim wIsMailClient As Boolean = False
                     Dim wFileSize As Int64 = 0
                     Dim wFileCount As Int64 = 0
-                    Dim wIsOpenedItem As Boolean = False
-                    Dim wIsEdge As Boolean = False
-                    ' The SF node marks the restore as the Edge case passed to DoAction.
+                    Dim wIsMsEdge As Boolean = False
+                    Dim wIsFullSF As Boolean = False
+                    ' The SF node restores the secret folder (isFullSF of DoAction).
                     If Me.TreeViewRestore.SelectedNode.Name = "SF" Then
-                        wIsEdge = True
+                        wIsFullSF = True
                     End If
                     ' ListViewRestore2 is tested first and is the only path that reports mail
-                    ' clients and opened items. ListViewRestore1 leaves both False, so the mail
+                    ' clients and Edge items. ListViewRestore1 leaves both False, so the mail
                     ' warning and the Edge steps follow only from ListViewRestore2.
                     Select Case True
                         Case Me.ListViewRestore2.Visible
@@ -457,7 +457,7 @@ Partial Public Class frmAirBackRestore
                                                                             wFileSize, _
                                                                             wFileCount, _
                                                                             wIsMailClient, _
-                                                                            wIsOpenedItem)
+                                                                            wIsMsEdge)
                         Case Me.ListViewRestore1.Visible
                             ret = MakeListOfRestore1(Me.TreeViewRestore.SelectedNode.Name, _
                                                                             Me.rdbRestoreSelect2.Checked, _
@@ -499,24 +499,24 @@ Partial Public Class frmAirBackRestore
                         End If
                     End If
                     '20180223
-                    Dim wSaveIniToS3 As Boolean = False
-                    Dim wRet As String = ""
-                    Dim wRetEdge As Boolean = False
+                    Dim wIsEdgeClosed As Boolean = False
+                    Dim wErrMsg As String = ""
+                    Dim wExistsEdge As Boolean = False
 
-                    ' Edge handling happens only when the list contains an opened item. The order
+                    ' Edge handling happens only when the list contains an Edge item. The order
                     ' is: check that Edge exists, check that it is running, get the user's
                     ' consent, close it, then restore. Cancelling the dialog stops before anything
                     ' is restored.
-                    If wIsOpenedItem Then
-                        wRetEdge = ExistsEdge(wRet)
+                    If wIsMsEdge Then
+                        wExistsEdge = ExistsEdge(wErrMsg)
                     Else
-                        wRetEdge = False
+                        wExistsEdge = False
                     End If
-                    If wRetEdge Then
+                    If wExistsEdge Then
                         If CheckEdgeProcess() Then
                             ' This flag records that Edge was closed here, so it is started again
                             ' after the restore.
-                            wSaveIniToS3 = True
+                            wIsEdgeClosed = True
                             Dim dlgKill As New dlgKillEdge
                             Dim result As DialogResult = dlgKill.ShowDialog(Me)
                             dlgKill.Dispose()
@@ -536,18 +536,18 @@ Partial Public Class frmAirBackRestore
                         Call _RestoreOrDelete.DoAction(RestoreOrDelete.enmActModeUI.Restore, Lists.list, Me, _
                                                        _SettingMain.tSeparateFile.Item(0), _
                                                        wPWord, Me.rdbRestoreSelect1.Checked, False, _
-                                                       wIsEdge, wFileSize, wFileCount, False, False, False, False)
+                                                       wIsFullSF, wFileSize, wFileCount, False, False, False, False)
                     Else
                         Call _RestoreOrDelete.DoAction(RestoreOrDelete.enmActModeUI.Restore, Lists.list, Me, _
                                                        _SettingMainPC.tSeparateFile.Item(0), _
                                                        wPWord, Me.rdbRestoreSelect1.Checked, False, _
-                                                       wIsEdge, wFileSize, wFileCount, False, False, False, False)
+                                                       wIsFullSF, wFileSize, wFileCount, False, False, False, False)
                     End If
                     ' After DoAction the registry key for Edge is removed. Edge is started again
                     ' only if it was closed above.
-                    If wIsOpenedItem Then   '20180502
+                    If wIsMsEdge Then   '20180502
                         Call DeleteRegKeyForEdge()
-                        If wSaveIniToS3 Then    '20180223
+                        If wIsEdgeClosed Then    '20180223
                             Call KickEdge()
                         End If
                     End If

@@ -228,29 +228,29 @@ Partial Public Class frmAirBackRestore
         Try
             Me.cmbSelBackupSet.Items.Clear()
             Dim exeName As String = ""
-            Dim saveFolder1 As String = ""
-            Dim saveFolder0 As String = ""
+            Dim toolFolder As String = ""
+            Dim riFolder As String = ""
             If modCommon._isStandAlone Then
                 exeName = Application.ExecutablePath
-                saveFolder1 = Path.GetDirectoryName(exeName)
-                saveFolder0 = Path.GetDirectoryName(saveFolder1)
+                toolFolder = Path.GetDirectoryName(exeName)
+                riFolder = Path.GetDirectoryName(toolFolder)
                 ' Stand-alone mode expects the exe in <media>\RI\<set>\, e.g.
-                ' E:\RI\<set>\AirBack.exe gives saveFolder1 = E:\RI\<set> and saveFolder0 = E:\RI.
+                ' E:\RI\<set>\AirBack.exe gives toolFolder = E:\RI\<set> and riFolder = E:\RI.
                 ' The name test ignores case.
-                If Path.GetFileName(saveFolder0).ToLower <> "RI".ToLower Then
+                If Path.GetFileName(riFolder).ToLower <> "RI".ToLower Then
                     Return False
                 End If
-                Dim sep0 As DirectoryInfo = _
-                    New DirectoryInfo(CommonVB.CommonFunc.AddFolderSlash(saveFolder0))
-                For Each sep1 As DirectoryInfo In sep0.GetDirectories
+                Dim riDir As DirectoryInfo = _
+                    New DirectoryInfo(CommonVB.CommonFunc.AddFolderSlash(riFolder))
+                For Each setDir As DirectoryInfo In riDir.GetDirectories
                     ' The exe's own folder is skipped; only sibling folders holding an AirBack.xml
                     ' count as backup sets.
-                    If sep1.FullName = saveFolder1 Then
+                    If setDir.FullName = toolFolder Then
                     Else
-                        If Not File.Exists(Path.Combine(sep1.FullName, "AirBack.xml")) Then
+                        If Not File.Exists(Path.Combine(setDir.FullName, "AirBack.xml")) Then
                             Continue For
                         End If
-                        Me.cmbSelBackupSet.Items.Add(sep1.FullName)
+                        Me.cmbSelBackupSet.Items.Add(setDir.FullName)
                     End If
                 Next
                 If Me.cmbSelBackupSet.Items.Count = 0 Then

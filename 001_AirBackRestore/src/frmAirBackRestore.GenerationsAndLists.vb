@@ -11,8 +11,6 @@ Imports System.Windows.Forms
 Partial Public Class frmAirBackRestore
     Inherits System.Windows.Forms.Form
 
-    'Windows フォーム デザイナーで必要です。
-
     Private Function MakeListOfRestore1(ByVal SelectedName As String,
                                         ByVal IsTemporaryFolder As Boolean,
                                         ByVal FolderFrom As String,
@@ -22,7 +20,7 @@ Partial Public Class frmAirBackRestore
                                         ByRef lstRestore As List(Of String),
                                         ByRef cntF As Long,
                                         ByRef cntD As Long,
-                                        Optional ByVal eRX77SourceTypeFoler As enmRX77SourceType = enmRX77SourceType.Invalid) As enmRetMakeList
+                                        Optional ByVal eRX77SourceTypeFolder As enmRX77SourceType = enmRX77SourceType.Invalid) As enmRetMakeList
         Dim eRX77SourceType As enmRX77SourceType
         ' One buffer is reused for every original-name lookup in the loop.
         Dim sbuf As New System.Text.StringBuilder("", 512)
@@ -36,7 +34,7 @@ Partial Public Class frmAirBackRestore
             ' Restore 変換
             dim myBaseDir as String = ""
             dim myKindDir as String = ""
-            Dim bIsJobCmd As Boolean = False
+            Dim bIsSF As Boolean = False
             dim targetFixed as String
             Dim isOriginalFileName As Boolean
 
@@ -65,11 +63,11 @@ Partial Public Class frmAirBackRestore
                     eRX77SourceType = enmRX77SourceType.その他
                     myBaseDir = ""
                     myKindDir = ""
-                    ' This kind has no base folder. Its entries are marked as job-command items
+                    ' This kind has no base folder. Its entries carry the secret-folder flag (isSF)
                     ' through the last field.
-                    bIsJobCmd = True
+                    bIsSF = True
                 Case enmBackupKind.選択フォルダ.ToString()
-                    If eRX77SourceTypeFoler = enmRX77SourceType.Invalid Then
+                    If eRX77SourceTypeFolder = enmRX77SourceType.Invalid Then
                         ' A selected folder is classified by which fixed directory segment appears
                         ' in the source path. Network backups are identified by FIX_DIR(1).
                         If InStr(FolderFrom, "\" & FIX_DIR(0) & "\") > 0 Then
@@ -78,7 +76,7 @@ Partial Public Class frmAirBackRestore
                             If InStr(FolderFrom, "\" & FIX_DIR(1) & "\") > 0 Then eRX77SourceType = enmRX77SourceType.ネットワーク
                         End If
                     Else
-                        eRX77SourceType = eRX77SourceTypeFoler
+                        eRX77SourceType = eRX77SourceTypeFolder
                     End If
                 Case Else
                     MsgBox("Logical error occurred")
@@ -115,23 +113,23 @@ Partial Public Class frmAirBackRestore
                 wpFrom = Path.Combine(FolderFrom, lstItem.Text)
 
                 If Directory.Exists(AddFolderSlash(wpFrom)) = True Then
-                    Dim wD1 As String = ""
-                    Dim wD2 As String = ""
+                    Dim wToRestore As String = ""
+                    Dim wStartPathDE As String = ""
 
                     If IsTemporaryFolder = True Then
-                        wD1 = FolderTo
-                        wD2 = FolderFrom
+                        wToRestore = FolderTo
+                        wStartPathDE = FolderFrom
                     Else
                         Select Case eRX77SourceType
                             Case enmRX77SourceType.ネットワーク
-                                wD1 = "\" & FolderFrom.Replace(targetFixed, "")
-                                wD2 = targetFixed & wD1.Replace("\\", "\")
+                                wToRestore = "\" & FolderFrom.Replace(targetFixed, "")
+                                wStartPathDE = targetFixed & wToRestore.Replace("\\", "\")
                             Case enmRX77SourceType.選択フォルダ
-                                wD1 = FolderLblHit
+                                wToRestore = FolderLblHit
                                 ' The drive colon is dropped because it cannot appear inside a
                                 ' folder name, e.g. "C:\Data" is looked up under
                                 ' targetFixed\C\Data.
-                                wD2 = Path.Combine(targetFixed, wD1.Replace(":", ""))
+                                wStartPathDE = Path.Combine(targetFixed, wToRestore.Replace(":", ""))
                             Case Else
                                 ' Stripping targetFixed maps a backup path back to its original
                                 ' place, e.g. targetFixed\Sub\a becomes myBaseDir\Sub\a.
@@ -139,13 +137,13 @@ Partial Public Class frmAirBackRestore
                                 ' The leading backslash must go, because Path.Combine treats a
                                 ' rooted second argument as absolute and would discard myBaseDir.
                                 If wStr.StartsWith("\") OrElse wStr.StartsWith(Path.DirectorySeparatorChar) Then wStr = wStr.Remove(0, 1)
-                                wD1 = Path.Combine(myBaseDir, wStr)
-                                wD2 = wpFrom
+                                wToRestore = Path.Combine(myBaseDir, wStr)
+                                wStartPathDE = wpFrom
                         End Select
                     End If
 
                     '   フォルダの場合、リストア対象フォルダ検索処理
-                    If AddRestoreList(eRX77SourceType, targetFixed, IsTemporaryFolder, wD2, wpFrom, wD1, lstRestore, pd, cntF, cntD, False, bIsJobCmd) = enmRetMakeList.CANCEL Then
+                    If AddRestoreList(eRX77SourceType, targetFixed, IsTemporaryFolder, wStartPathDE, wpFrom, wToRestore, lstRestore, pd, cntF, cntD, False, bIsSF) = enmRetMakeList.CANCEL Then
                         Return enmRetMakeList.CANCEL
                     End If
                 Else
@@ -200,10 +198,10 @@ Partial Public Class frmAirBackRestore
                         End If
                     End If
 
-                    ' Each entry has the form type|kind|from|to|originalNameFlag|jobFlag. The
+                    ' Each entry has the form type|kind|from|to|originalNameFlag|sfFlag. The
                     ' flags are "1" or "0".
                     lstRestore.Add(eRX77SourceType.ToString & "|" & enmRX77SourceKind.ファイル & "|" & wpFrom & "|" & wpTo & "|" &
-                                   (IIf(isOriginalFileName = True, "1", "0")).ToString() & "|" & (IIf(bIsJobCmd = True, "1", "0")).ToString())
+                                   (IIf(isOriginalFileName = True, "1", "0")).ToString() & "|" & (IIf(bIsSF = True, "1", "0")).ToString())
                     cntF += 1
                     pd.CountUp()
                     pd.Message = "リストアリスト作成中... " & pd.Total.ToString()

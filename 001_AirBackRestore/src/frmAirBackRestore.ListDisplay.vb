@@ -77,7 +77,6 @@ Partial Public Class frmAirBackRestore
     Private Sub DispNodes(ByVal NowGeneration As String, ByVal eNode As TreeNode, ByRef ListviewTmp As ListView, Optional ByRef backupBase As String = "")
         Dim folderList As New List(Of String)
         Try
-            Dim iconFromExt1 As System.Drawing.Icon = Nothing
             Dim BaseFolderName As String = ""
             Dim tmpFileName As String
             Dim sType As CommonVB.CommonFunc.enmRX77SourceType
@@ -94,7 +93,6 @@ Partial Public Class frmAirBackRestore
                         sType = CommonVB.CommonFunc.GetRx77SourceTypeMailorBrowser(tmpFileName)
                         searchFolder = GetTargetBase(sType, cmbSelBackupSet.Items(cmbSelBackupSet.SelectedIndex).ToString, _isStandAlone) & NowGeneration
                         Dim directoryInfo1 As New DirectoryInfo(AddFolderSlash(searchFolder))
-                        directoryInfo1 = New DirectoryInfo(AddFolderSlash(searchFolder))
                         ' A mailer or browser is listed only if its backup folder for this
                         ' generation exists and holds at least one file or subfolder.
                         If directoryInfo1.Exists = True Then
@@ -111,7 +109,6 @@ Partial Public Class frmAirBackRestore
                         sType = CommonVB.CommonFunc.GetRx77SourceTypeMailorBrowser(tmpFileName)
                         searchFolder = GetTargetBase(sType, cmbSelBackupSet.Items(cmbSelBackupSet.SelectedIndex).ToString, _isStandAlone) & NowGeneration
                         Dim directoryInfo1 As New DirectoryInfo(AddFolderSlash(searchFolder))
-                        directoryInfo1 = New DirectoryInfo(AddFolderSlash(searchFolder))
                         If directoryInfo1.Exists = True Then
                             If directoryInfo1.GetDirectories.Length > 0 Or directoryInfo1.GetFiles.Length > 0 Then
                                 folderList.Add(tmpFileName)
@@ -122,7 +119,6 @@ Partial Public Class frmAirBackRestore
                 Case enmBackupKind.FolderOthers.ToString
 
                     For i As Integer = 5 To _SettingsSeparate(0).tSetting.Count - 1
-                        Dim tmpFileName1 As String
                         If IsFolderObject(_SettingsSeparate(0).tSetting(i).BackupKind) = False Then Continue For
                         tmpFileName = _SettingsSeparate(0).tSetting(i).BackupObject
                         Dim SType1 As CommonVB.CommonFunc.enmRX77SourceType = GetDriveKind(tmpFileName)
@@ -130,8 +126,7 @@ Partial Public Class frmAirBackRestore
                         ' Network whatever GetDriveKind returned.
                         If _SettingsSeparate(0).tSetting(i).isNetworkDrive = True Then
                             SType1 = enmRX77SourceType.Network
-                            tmpFileName1 = CommonVB.CommonFunc.GetUNCFromFullPath(_SettingsSeparate(0).tSetting(i).BackupObject)
-                            tmpFileName = tmpFileName1
+                            tmpFileName = CommonVB.CommonFunc.GetUNCFromFullPath(_SettingsSeparate(0).tSetting(i).BackupObject)
                         End If
                         ' Builds the relative path inside the backup. For example, "C:\data"
                         ' becomes "C\data" and "\\srv\share" becomes "srv\share".
@@ -170,9 +165,9 @@ Partial Public Class frmAirBackRestore
                 Dim rx77Kind As CommonVB.CommonFunc.enmRX77SourceType = enmRX77SourceType.RemovableDisk
                 Select Case eNode.Name
                     Case "メール", "インターネット"
-                        Dim Browser As Integer
-                        BaseFolderName = CommonVB.CommonFunc.GetMailerBrowerName(tmpFilename1, Browser)
-                        rx77Kind = GetEnmRx77SourceType(Browser)
+                        Dim clientIndex As Integer
+                        BaseFolderName = CommonVB.CommonFunc.GetMailerBrowerName(tmpFilename1, clientIndex)
+                        rx77Kind = GetEnmRx77SourceType(clientIndex)
                     Case "SF"
                         BaseFolderName = tmpFilename1
                         rx77Kind = enmRX77SourceType.SynchFac
@@ -381,7 +376,6 @@ Partial Public Class frmAirBackRestore
 
         Dim itemText As String
         Dim isFile As Boolean
-        Dim shinfo1 As New CommonVB.CommonFunc.SHFILEINFO()
 
         Try
             If Directory.Exists(AddFolderSlash(FullPath)) = True Then
@@ -400,16 +394,16 @@ Partial Public Class frmAirBackRestore
             dispItems(cntDisp).Name = IIf(isFile, 1, 0).ToString
             dispItems(cntDisp).Checked = isChecked
 
-            Dim SignatureExtension As Integer
+            Dim imageIndex As Integer
             If isFile Then
                 Dim ext As String = Path.GetExtension(itemText)
                 ' Retrieve an icon that is already member of ImageList
-                SignatureExtension = _listExt.IndexOf(ext.ToLower)
-                If SignatureExtension < 0 Then SignatureExtension = 1
+                imageIndex = _listExt.IndexOf(ext.ToLower)
+                If imageIndex < 0 Then imageIndex = 1
             Else
-                SignatureExtension = 0
+                imageIndex = 0
             End If
-            dispItems(cntDisp).ImageIndex = SignatureExtension
+            dispItems(cntDisp).ImageIndex = imageIndex
 
             If isFile Then
                 Dim tmpFile As New FileInfo(FullPath)
@@ -421,9 +415,9 @@ Partial Public Class frmAirBackRestore
                 ' Only folder rows carry their full path in Tag.
                 dispItems(cntDisp).Tag = FullPath
             End If
-            ' SignatureExtension indexes both the icon and the type name, so _listKindName must
+            ' imageIndex indexes both the icon and the type name, so _listKindName must
             ' have at least as many entries as the icon indexes used.
-            dispItems(cntDisp).SubItems.Add(_listKindName(SignatureExtension))
+            dispItems(cntDisp).SubItems.Add(_listKindName(imageIndex))
             dispItems(cntDisp).SubItems.Add(LastUpdateTime.ToShortDateString & " " & LastUpdateTime.ToShortTimeString)
             cntDisp += 1
             Return True

@@ -21,7 +21,7 @@ Partial Public Class frmAirBackRestore
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function GetTargetBase(ByVal RX77SourceType As CommonFunc.enmRX77SourceType, ByVal mediaBase As String, Optional isStandAlone As Boolean = False) As String
-        Dim FirstString As String = ""
+        Dim TargetBase As String = ""
 
         If isStandAlone = False Then
             ' Unless stand-alone, backups live under "RI\<current Windows user name>" below the
@@ -32,65 +32,65 @@ Partial Public Class frmAirBackRestore
 
         Select Case RX77SourceType
             Case CommonFunc.enmRX77SourceType.Other
-                FirstString = Path.Combine(mediaBase, FIX_DIR(0))
+                TargetBase = Path.Combine(mediaBase, FIX_DIR(0))
 
             Case CommonFunc.enmRX77SourceType.Network
-                FirstString = Path.Combine(mediaBase, FIX_DIR(1))
+                TargetBase = Path.Combine(mediaBase, FIX_DIR(1))
 
             Case CommonFunc.enmRX77SourceType.Zenlogic
-                FirstString = Path.Combine(mediaBase, FIX_DIR(2))
+                TargetBase = Path.Combine(mediaBase, FIX_DIR(2))
 
             Case CommonFunc.enmRX77SourceType.Desktop
-                FirstString = Path.Combine(mediaBase, FIX_DIR(3))
+                TargetBase = Path.Combine(mediaBase, FIX_DIR(3))
 
             Case CommonFunc.enmRX77SourceType.SmartSync
-                FirstString = Path.Combine(mediaBase, FIX_DIR(4))
+                TargetBase = Path.Combine(mediaBase, FIX_DIR(4))
 
             Case CommonFunc.enmRX77SourceType.a360line
-                FirstString = Path.Combine(mediaBase, FIX_DIR(5))
+                TargetBase = Path.Combine(mediaBase, FIX_DIR(5))
 
             Case CommonFunc.enmRX77SourceType.MyDocuments
-                FirstString = Path.Combine(mediaBase, FIX_DIR(6))
+                TargetBase = Path.Combine(mediaBase, FIX_DIR(6))
 
             Case CommonFunc.enmRX77SourceType.OutlookExpress6
-                FirstString = Path.Combine(mediaBase, FIX_DIR(7))
+                TargetBase = Path.Combine(mediaBase, FIX_DIR(7))
 
             Case CommonFunc.enmRX77SourceType.OutLookExpress5
-                FirstString = Path.Combine(mediaBase, FIX_DIR(8))
+                TargetBase = Path.Combine(mediaBase, FIX_DIR(8))
 
             Case CommonFunc.enmRX77SourceType.MicrosoftMail
-                FirstString = Path.Combine(mediaBase, FIX_DIR(9))
+                TargetBase = Path.Combine(mediaBase, FIX_DIR(9))
 
             Case CommonFunc.enmRX77SourceType.Becky
-                FirstString = Path.Combine(mediaBase, FIX_DIR(10))
+                TargetBase = Path.Combine(mediaBase, FIX_DIR(10))
 
             Case CommonFunc.enmRX77SourceType.Sleipnir
-                FirstString = Path.Combine(mediaBase, FIX_DIR(11))
+                TargetBase = Path.Combine(mediaBase, FIX_DIR(11))
 
             Case CommonFunc.enmRX77SourceType.NetscapeNewsMail
-                FirstString = Path.Combine(mediaBase, FIX_DIR(12))
+                TargetBase = Path.Combine(mediaBase, FIX_DIR(12))
 
             Case CommonFunc.enmRX77SourceType.MicrosoftEdge
-                FirstString = Path.Combine(mediaBase, FIX_DIR(13))
+                TargetBase = Path.Combine(mediaBase, FIX_DIR(13))
 
             Case CommonFunc.enmRX77SourceType.IEFavorites
-                FirstString = Path.Combine(mediaBase, FIX_DIR(14))
+                TargetBase = Path.Combine(mediaBase, FIX_DIR(14))
 
             Case CommonFunc.enmRX77SourceType.Chrome
-                FirstString = Path.Combine(mediaBase, FIX_DIR(15))
+                TargetBase = Path.Combine(mediaBase, FIX_DIR(15))
 
             Case CommonFunc.enmRX77SourceType.EudoraMail
-                FirstString = Path.Combine(mediaBase, FIX_DIR(16))
+                TargetBase = Path.Combine(mediaBase, FIX_DIR(16))
 
             Case CommonFunc.enmRX77SourceType.ZenlogicMy
-                FirstString = Path.Combine(mediaBase, FIX_DIR(17))
+                TargetBase = Path.Combine(mediaBase, FIX_DIR(17))
 
         End Select
 
         ' The trailing "\" lets callers append the generation string with "&", as
-        ' MakeListOfDelete1 does. A source type without a case leaves FirstString empty, so the
+        ' MakeListOfDelete1 does. A source type without a case leaves TargetBase empty, so the
         ' result is just "\".
-        Return FirstString & "\"
+        Return TargetBase & "\"
 
     End Function
 
@@ -214,7 +214,7 @@ Partial Public Class frmAirBackRestore
                 '-- 種別の決定
                 Dim enmType As CommonFunc.enmRX77SourceType = CommonFunc.enmRX77SourceType.Other
                 Dim tName As String = ""
-                Dim SigTergetFolder As String = ""
+                Dim SigTargetFolder As String = ""
                 Dim SigTarget As String
 
                 Select Case SelectedNode.Name
@@ -271,7 +271,7 @@ Partial Public Class frmAirBackRestore
 
                         If rdbRestoreSelect1.Checked = True Then
                             Dim idx As Integer = GetFolderSettingIndex("")
-                            SigTergetFolder = _SettingsSeparate(0).tSetting(idx).BackupObject.ToString
+                            SigTargetFolder = _SettingsSeparate(0).tSetting(idx).BackupObject.ToString
                         End If
 
                 End Select
@@ -279,10 +279,10 @@ Partial Public Class frmAirBackRestore
                 If Directory.Exists(CommonFunc.AddFolderSlash(Path.Combine(lblFolderKeep.Text, itm.Text))) = True Then
                     ' A folder is expanded recursively. Any result other than OK (cancel or error)
                     ' empties the list and is passed on to the caller.
-                    Dim rr As enmRetMakeList = MakeListOfDelete(CommonFunc.AddFolderSlash(Path.Combine(lblFolderKeep.Text, itm.Text)), lstMake, dlg, Me, cntF, cntD)
-                    If rr <> enmRetMakeList.OK Then
+                    Dim retMake As enmRetMakeList = MakeListOfDelete(CommonFunc.AddFolderSlash(Path.Combine(lblFolderKeep.Text, itm.Text)), lstMake, dlg, Me, cntF, cntD)
+                    If retMake <> enmRetMakeList.OK Then
                         lstMake.Clear()
-                        Return rr
+                        Return retMake
                     End If
                 Else
                     If File.Exists(Path.Combine(lblFolderKeep.Text, itm.Text)) = True Then
@@ -599,9 +599,9 @@ Partial Public Class frmAirBackRestore
                                     ' pointing at the backup generation folder, with no per-file
                                     ' entries. This entry has two more fields ("||0") than the
                                     ' delete entries.
-                                    Dim FoldTo = Path.Combine(GetTargetBase(enmType, cmbSelBackupSet.SelectedItem.ToString, _isStandAlone), GetGenerationString)
+                                    Dim GenerationFolder = Path.Combine(GetTargetBase(enmType, cmbSelBackupSet.SelectedItem.ToString, _isStandAlone), GetGenerationString)
 
-                                    lstRestore.Add(enmType.ToString & "|" & CommonFunc.enmBackupInkds.Folder & "|" & FoldTo & "||0")
+                                    lstRestore.Add(enmType.ToString & "|" & CommonFunc.enmBackupInkds.Folder & "|" & GenerationFolder & "||0")
                                     cntD += 1
                                     dlg.CountUp()
                                     dlg.Message = "リストアリスト作成中... " & dlg.Total.ToString

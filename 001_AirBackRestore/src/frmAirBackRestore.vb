@@ -68,8 +68,8 @@ Partial Public Class frmAirBackRestore
 
     Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
 
-    Private Shared _outputErr As [String] = ""
-    Private Shared _outputStd As [String] = ""
+    Private Shared _outputErr As String = ""
+    Private Shared _outputStd As String = ""
 
     Sub New()
 
