@@ -25,7 +25,7 @@ Public Class ProgressDialog
         End Set
     End Property
 
-    Public WriteOnly Property DisablCancel() As Boolean
+    Public WriteOnly Property DisableCancel() As Boolean
         Set(ByVal value As Boolean)
             If value Then
                 ' Uses the form directly, so call this only after Show.
@@ -80,7 +80,7 @@ Public Class ProgressDialog
         Set(ByVal value As Integer)
             _maximum = value
             If Not form Is Nothing Then
-                form.Invoke(New MethodInvoker(AddressOf SetProgressMaximun))
+                form.Invoke(New MethodInvoker(AddressOf SetProgressMaximum))
             End If
         End Set
     End Property
@@ -192,7 +192,7 @@ Public Class ProgressDialog
         ' Every value set before Show is only stored in fields and copied to the controls here.
         form = New dlgProgress()
         form.Text = _title
-        AddHandler form.btnCancel.Click, AddressOf Button1_Click
+        AddHandler form.btnCancel.Click, AddressOf btnCancel_Click
         AddHandler form.Closing, AddressOf Me.form_Closing
         AddHandler form.Activated, AddressOf Me.form_Activated
         form.ProgressBar1.Minimum = _minimum
@@ -291,7 +291,7 @@ Public Class ProgressDialog
 
     End Sub
 
-    Private Sub SetProgressMaximun()
+    Private Sub SetProgressMaximum()
 
         If Not form Is Nothing And Not form.IsDisposed Then
             form.ProgressBar1.Maximum = _maximum
@@ -307,7 +307,7 @@ Public Class ProgressDialog
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         _canceled = True
     End Sub
 

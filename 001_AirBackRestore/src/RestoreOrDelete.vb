@@ -542,7 +542,7 @@ Public Class RestoreOrDelete
                 If RX77BackupType > 0 AndAlso isNotFreePath = True Then
                     ' Cancel is disabled for mailer kinds in folder mode. Nothing in this method
                     ' turns it back on.
-                    _pd.DisablCancel = True
+                    _pd.DisableCancel = True
                 End If
 
                 ' リストア種別が違う場合
@@ -861,11 +861,11 @@ Public Class RestoreOrDelete
                             _pd.TopMost = False
 
                             ' 設定ファイルの構造体を作成
-                            Dim RX77option2 As typOption = Nothing
+                            Dim RX77mailerOption As typOption = Nothing
                             ' A Structure assigned Nothing has every string field null. initialize
                             ' replaces them with empty strings before the structure is handed to
                             ' native code.
-                            RX77option2.initialize()
+                            RX77mailerOption.initialize()
 
                             ' 一時Folderをデフォルトの場所に変更
                             If _TmpPath = "" Then
@@ -874,12 +874,12 @@ Public Class RestoreOrDelete
                                 _TmpPath = System.IO.Path.GetTempPath()
                             End If
 
-                            RX77option2.szTemporaryFolder = _TmpPath    ' 任意の作業用フォルダを指定
-                            RX77option2.szLogFolder = _LogPath
+                            RX77mailerOption.szTemporaryFolder = _TmpPath    ' 任意の作業用フォルダを指定
+                            RX77mailerOption.szLogFolder = _LogPath
 
-                            RX77option2.szMessageCaption = "メールリストア"
+                            RX77mailerOption.szMessageCaption = "メールリストア"
 
-                            Dim ProgressRoutine As CALLBACK_STATUS = Nothing
+                            Dim mailerCallback As CALLBACK_STATUS = Nothing
                             ' GetTempFileName creates an empty file and returns its path. The DLL
                             ' is given that path for its list of restored items, which is logged
                             ' and then deleted below.
@@ -888,7 +888,7 @@ Public Class RestoreOrDelete
                             ' dialog's cancel is only checked after the call returns. A return of
                             ' 0 means success; any other value is a failure, and this same value
                             ' decides the count in CountUpMail in folder mode.
-                            RestoreFileError = RX77mailerRestore(RX77BackupType, strBackup(2), RX77Option, RX77key, ProgressRoutine, 0, True, RX77option2, lstFileName)
+                            RestoreFileError = RX77mailerRestore(RX77BackupType, strBackup(2), RX77Option, RX77key, mailerCallback, 0, True, RX77mailerOption, lstFileName)
                             If RestoreFileError = 0 Then
                                 ' 成功
                                 WriteLog(_TmpFile, Now(), enmMessageLevelLog.OK, 0, strBackup(2), strBackup(3))

@@ -337,7 +337,7 @@ Public Class frmSearch
                     Exit Sub
                 End If
                 Dim lstListViewCopySources As New List(Of ListViewItem)
-                Dim bIsMakeSecretTmpDir As Boolean = False
+                Dim bIsNeedPassPhrase As Boolean = False
                 For Each refItem As ListViewItem In Me.ListViewResult.Items
                     If refItem.Selected = False Then
                         Continue For
@@ -345,7 +345,7 @@ Public Class frmSearch
                     lstListViewCopySources.Add(refItem)
                     '
                     If Not refItem.SubItems(1).Text.StartsWith("シークレットフォルダー") Then
-                        bIsMakeSecretTmpDir = True
+                        bIsNeedPassPhrase = True
                     End If
                 Next
                 '---------------------------------------------------
@@ -361,7 +361,7 @@ Public Class frmSearch
                 Dim PassPhrase As String = ""
                 ' The passphrase prompt comes before the confirmation. Cancelling either one
                 ' returns before any control is disabled.
-                If bIsMakeSecretTmpDir = True Then
+                If bIsNeedPassPhrase = True Then
                     Dim bRtn As Boolean = modCommon.DoCheckPassPhrase(_tSeparateMedia.IsEncryption, _
                                                          modCommon._LKey, _
                                                          _tSeparatePC.PassPhrase, _
@@ -557,7 +557,7 @@ Public Class frmSearch
                     ' files and subfolders to the same list and counters.
                     cntD += 1
                     '定義ファイルのRestoreFolderをRestoreFolderに置き換えつつ、検索
-                    ReSerachFolderAndFile(eRX77SourceType, Folder, RestoreFolder, IO.Path.Combine(Folder, Name), retList, cntF, cntD)
+                    ReSearchFolderAndFile(eRX77SourceType, Folder, RestoreFolder, IO.Path.Combine(Folder, Name), retList, cntF, cntD)
                     '----------------------------------------------------------
                     'ファイル
                     '----------------------------------------------------------
@@ -590,7 +590,7 @@ Public Class frmSearch
     ''' <param name="cntD"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Private Function ReSerachFolderAndFile(eRX77SourceType As CommonVB.CommonFunc.enmRX77SourceType, ByVal BackupFolder As String, ByVal ToRestore As String, ByVal StartPath As String, ByRef lstTmp As List(Of String), ByRef cntF As Long, ByRef cntD As Long) As Boolean
+    Private Function ReSearchFolderAndFile(eRX77SourceType As CommonVB.CommonFunc.enmRX77SourceType, ByVal BackupFolder As String, ByVal ToRestore As String, ByVal StartPath As String, ByRef lstTmp As List(Of String), ByRef cntF As Long, ByRef cntD As Long) As Boolean
         Try
             ' The contents come from the file system, not from the search results. A selected
             ' folder therefore brings everything inside it, regardless of keywords or dates.
@@ -619,7 +619,7 @@ Public Class frmSearch
                 End If
                 cntD += 1
                 '再帰
-                ReSerachFolderAndFile(eRX77SourceType, BackupFolder, ToRestore, dr.FullName, lstTmp, cntF, cntD)
+                ReSearchFolderAndFile(eRX77SourceType, BackupFolder, ToRestore, dr.FullName, lstTmp, cntF, cntD)
             Next
             Return True
         Catch ex As Exception
@@ -680,17 +680,17 @@ Public Class frmSearch
             Dim RX77SourceType As CommonVB.CommonFunc.enmRX77SourceType = CommonVB.CommonFunc.enmRX77SourceType.ACT仕掛中
             Dim fs As System.IO.FileInfo = Nothing
             Dim LastFolder As String = ""
-            Dim bIsTopAndSecret As Boolean = False
-            Dim flg As Boolean = False
+            Dim bIsTop As Boolean = False
+            Dim bIsInRange As Boolean = False
             Dim files_date As String = ""
             Dim bIsMatched As Boolean = False
-            Dim strRemoveDot As String = ""
+            Dim strPattern As String = ""
             LastFolder = SearchPath.Replace(setBackupPath, "")
             ' An empty remainder means this call is at the root. Files directly in the root are
             ' never listed, and only at the root are the TMP and RM subfolders skipped.
             If LastFolder = "" Then
                 'トップフォルダでは、「仕掛中」しかないのでそれを記入
-                bIsTopAndSecret = True
+                bIsTop = True
             Else
                 ' The SF folder's own files are not listed, but its subfolders are still searched.
                 If LastFolder = IO.Path.DirectorySeparatorChar & "SF" Then
@@ -711,20 +711,20 @@ Public Class frmSearch
                     RX77SourceType = modCommon.ChgRx77SourceType(RX77Dir)
                     '検索した日数はどうか
                     bIsMatched = False
-                    flg = False
+                    bIsInRange = False
                     ' The modified date is reduced to the day, so the time of day never affects
                     ' the range test.
                     files_date = fs.LastWriteTime.ToString("yyyyMMdd")
                     '検索語句の記号をエスケープし、「*」をワイルドカードにする
-                    strRemoveDot = StrDiv.ToLower
+                    strPattern = StrDiv.ToLower
                     ' The keyword is lowercased and regex-escaped, then the escaped "\*" is turned
                     ' back into ".*". For example, "rep*24" becomes "rep.*24". Every other symbol
                     ' the user types is matched literally.
-                    strRemoveDot = Regex.Escape(strRemoveDot)
-                    strRemoveDot = strRemoveDot.Replace("\*", ".*")
+                    strPattern = Regex.Escape(strPattern)
+                    strPattern = strPattern.Replace("\*", ".*")
                     'RegEx使用
                     '文字列だけの判定の場合OK
-                    If Regex.IsMatch(fs.FullName.ToLower(), "^.*(" & strRemoveDot & ").*$") Then
+                    If Regex.IsMatch(fs.FullName.ToLower(), "^.*(" & strPattern & ").*$") Then
                         bIsMatched = True
                     End If
                     '文字列一致の場合の再判定
@@ -734,21 +734,21 @@ Public Class frmSearch
                         ' start "20240105", end "20240131" and a file dated "20240110" gives a
                         ' match. The end day is inclusive for the whole day.
                         If (findStart = "" And findEnd = "") = True Then
-                            flg = True
+                            bIsInRange = True
                         Else
                             If (findStart <> "" And findEnd = "") = True Then
-                                If findStart <= files_date Then flg = True
+                                If findStart <= files_date Then bIsInRange = True
                             Else
                                 If (findStart = "" And findEnd <> "") = True Then
-                                    If files_date <= findEnd Then flg = True
+                                    If files_date <= findEnd Then bIsInRange = True
                                 Else
                                     If (findStart <> "" And findEnd <> "") = True Then
-                                        If findStart <= files_date And files_date <= findEnd Then flg = True
+                                        If findStart <= files_date And files_date <= findEnd Then bIsInRange = True
                                     End If
                                 End If
                             End If
                         End If
-                        If flg Then
+                        If bIsInRange Then
                             DispListViewItem(fs.Name, System.IO.Path.GetDirectoryName(fs.FullName), fs.Length, fs.LastWriteTime.ToString("yyyy/MM/dd HH:mm"), folder, RX77SourceType)
                         End If
                     End If
@@ -766,7 +766,7 @@ SearchSubFolders:
                 If _isSearchCanceled Then
                     Exit Sub
                 End If
-                If bIsTopAndSecret Then
+                If bIsTop Then
                     '除外する一時フォルダ(TMP、RM)
                     If subFolder.Name = "TMP" Or subFolder.Name = "RM" Then Continue For
                 End If
@@ -793,12 +793,12 @@ SearchSubFolders:
                 '---------------------------------------------------------
                 '検索文字列
                 bIsMatched = False
-                strRemoveDot = StrDiv.ToLower
-                strRemoveDot = Regex.Escape(strRemoveDot)
-                strRemoveDot = strRemoveDot.Replace("\*", ".*")
+                strPattern = StrDiv.ToLower
+                strPattern = Regex.Escape(strPattern)
+                strPattern = strPattern.Replace("\*", ".*")
                 'RegEx使用
                 '文字列だけの判定の場合OK
-                If Regex.IsMatch(TargetPath.ToLower(), "^.*(" & strRemoveDot & ").*$") Then
+                If Regex.IsMatch(TargetPath.ToLower(), "^.*(" & strPattern & ").*$") Then
                     bIsMatched = True
                 End If
                 '文字列一致の場合の再判定
@@ -815,24 +815,24 @@ SearchSubFolders:
                     'Rx77Dir列挙型を求める
                     RX77SourceType = modCommon.ChgRx77SourceType(RX77Dir)
 
-                    flg = False
+                    bIsInRange = False
                     files_date = subFolder.LastWriteTime.ToString("yyyyMMdd")
                     If (findStart = "" And findEnd = "") = True Then
-                        flg = True
+                        bIsInRange = True
                     Else
                         If (findStart <> "" And findEnd = "") = True Then
-                            If findStart <= files_date Then flg = True
+                            If findStart <= files_date Then bIsInRange = True
                         Else
                             If (findStart = "" And findEnd <> "") = True Then
-                                If files_date <= findEnd Then flg = True
+                                If files_date <= findEnd Then bIsInRange = True
                             Else
                                 If (findStart <> "" And findEnd <> "") = True Then
-                                    If findStart <= files_date And files_date <= findEnd Then flg = True
+                                    If findStart <= files_date And files_date <= findEnd Then bIsInRange = True
                                 End If
                             End If
                         End If
                     End If
-                    If flg Then
+                    If bIsInRange Then
                         ' Length -1 marks a folder. It produces an empty size cell, which restore
                         ' and delete rely on.
                         DispListViewItem(subFolder.Name, System.IO.Path.GetDirectoryName(subFolder.FullName), -1, subFolder.LastWriteTime.ToString, folder, RX77SourceType)
