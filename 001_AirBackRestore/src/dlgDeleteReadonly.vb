@@ -4,13 +4,10 @@ Public Class dlgDeleteReadonly
     End Sub
 
     Private Sub Button_Click(sender As Object, e As EventArgs) Handles btnAll.Click, btnCancel.Click
-        Dim which As Boolean = True
-
-        ' which is always True, so this tests sender identity. Confirming returns Yes, not OK, so
-        ' callers must check for Yes.
-        If which = (sender Is Me.btnAll) Then
+        ' Confirming returns Yes, not OK, so callers must check for Yes.
+        If sender Is Me.btnAll Then
             Me.DialogResult = System.Windows.Forms.DialogResult.Yes
-        ElseIf which = (sender Is btnCancel) Then
+        ElseIf sender Is btnCancel Then
             Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         End If
 

@@ -345,7 +345,7 @@ Public Class frmDispLog
                 ' the Information icon; anything else gets the Warning icon (image indexes 0 and
                 ' 2).
                 Select Case CInt(Me._tLogBuffVar.result)
-                    Case 0, 1
+                    Case RestoreOrDelete.enmMessageLevelLog.INFO, RestoreOrDelete.enmMessageLevelLog.OK
                         .Items(tIndex).ImageIndex = 0
                     Case Else
                         .Items(tIndex).ImageIndex = 2

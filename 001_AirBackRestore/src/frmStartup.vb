@@ -12,7 +12,6 @@ Public Class frmStartup
             basePath = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "RI\AirBack\" + Environment.UserName)
             Dim iniFile As String
             iniFile = System.IO.Path.Combine(basePath, "AirBack.ini")
-            iniFile = System.IO.Path.Combine(basePath, iniFile)
             If System.IO.File.Exists(iniFile) = True Then
                 'パス情報
                 _SetPath = ReadStringFromIni(iniFile, "Folder", "Set", "")
